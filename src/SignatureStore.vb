@@ -1,0 +1,182 @@
+Imports OBVOTIX.Connection
+
+Friend Class SignatureStore
+    Implements IDisposable
+    Private disposedValue As Boolean = False        ' To detect redundant calls
+    Private Enum CryptoAction
+        jmEncrypt = 1
+        jmDecrypt = 2
+    End Enum
+    Private Input As IO.FileStream
+    Private Output As IO.FileStream
+    Private KeyWord(31) As Byte
+    Private IVWord(15) As Byte
+    Private Const jmTestWord As String = "PASSWORD_PLACEHOLDER"
+
+    Private Sub CreateKeys(prmPassword As String)
+
+        ' Create a string to derive the key from.
+
+        Dim jSalt() As Byte
+        Dim jSaltS As String
+        Dim jKeySize As Integer
+        Dim jpdb As System.Security.Cryptography.Rfc2898DeriveBytes
+        jKeySize = 128
+        jSaltS = "SALT_PLACEHOLDER"
+        jSalt = System.Text.Encoding.ASCII.GetBytes(jSaltS)
+        jpdb = New System.Security.Cryptography.Rfc2898DeriveBytes(prmPassword, jSalt, 1000)
+        KeyWord = jpdb.GetBytes(CInt(jKeySize / 8))
+        IVWord = jpdb.GetBytes(CInt(jKeySize / 8))
+        Array.Clear(jSalt, 0, jSalt.GetUpperBound(0))
+        jSalt = Nothing
+        jpdb = Nothing
+    End Sub
+    Private Function EncryptDecryptFile(prmInputFile As String, prmOutputFile As String,
+                                        prmDirection As CryptoAction) As Boolean
+        Dim SourceFileContents(4096) As Byte
+        Dim bytesRead As Integer
+        Dim cst As Security.Cryptography.CryptoStream
+        Dim Rgb As System.Security.Cryptography.RijndaelManaged
+        Dim icr As System.Security.Cryptography.ICryptoTransform
+        Dim bTF As Boolean = False
+        Try
+            Input = New IO.FileStream(prmInputFile, IO.FileMode.Open, IO.FileAccess.Read)
+
+
+            Output = New IO.FileStream(prmOutputFile, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
+            Output.SetLength(0)
+
+            Dim TotalBytes As Long = Input.Length
+            Rgb = New System.Security.Cryptography.RijndaelManaged
+            If prmDirection = CryptoAction.jmEncrypt Then
+                icr = Rgb.CreateEncryptor(KeyWord, IVWord)
+            Else
+                icr = Rgb.CreateDecryptor(KeyWord, IVWord)
+            End If
+            cst = New System.Security.Cryptography.CryptoStream(Output, icr, Security.Cryptography.CryptoStreamMode.Write)
+            bytesRead = Input.Read(SourceFileContents, 0, SourceFileContents.Length)
+            Do While bytesRead > 0
+                cst.Write(SourceFileContents, 0, bytesRead)
+                bytesRead = Input.Read(SourceFileContents, 0, SourceFileContents.Length)
+            Loop
+            cst.FlushFinalBlock()
+            cst.Close()
+            cst.Dispose()
+            Input.Close()
+            Output.Close()
+            Array.Clear(SourceFileContents, 0, SourceFileContents.GetUpperBound(0))
+            icr.Dispose()
+            icr = Nothing
+            Rgb = Nothing
+            bTF = True
+        Catch Ex As Exception
+            Dim eMSG As String
+            If prmDirection = CryptoAction.jmEncrypt Then
+                eMSG = "Error trying to save file." & Ex.Message
+            Else
+                eMSG = "Error trying to retrieve file. " & Ex.Message
+            End If
+            MsgBox(eMSG, MsgBoxStyle.Critical, "PCJIMS Imaging - Error")
+        Finally
+            If Input IsNot Nothing Then
+                Input.Close()
+                Input.Dispose()
+
+            End If
+            If Output IsNot Nothing Then
+                Output.Close()
+                Output.Dispose()
+            End If
+
+        End Try
+        Return bTF
+    End Function
+
+    Public Function DecryptDoc(prmFilePath As String,
+                               Optional prmEncryptedFile As Boolean = True) As String
+
+        Dim returnValue As String
+        returnValue = GetTempFolder(True) & "G" & IO.Path.GetFileName(prmFilePath)
+        If IO.File.Exists(returnValue) = False Then
+            If prmEncryptedFile = True Then
+                EncryptDecryptFile(prmFilePath, returnValue, CryptoAction.jmDecrypt)
+            Else
+                IO.File.Copy(prmFilePath, returnValue, True)
+            End If
+        End If
+        Return returnValue
+    End Function
+    Private Sub EncryptDoc(prmInFilePath As String, prmOutFilePath As String)
+        EncryptDecryptFile(prmInFilePath, prmOutFilePath, CryptoAction.jmEncrypt)
+    End Sub
+
+    Public Function EncryptSignature(prmSignatureFile As String) As Byte()
+
+        Dim TempFile As String = GetTempFolder(False) & FreeFile() & ".tmp"
+        EncryptDoc(prmSignatureFile, TempFile)
+        Dim retVal() As Byte = IO.File.ReadAllBytes(TempFile)
+        Try
+            IO.File.Delete(TempFile)
+        Catch ex As Exception
+
+        End Try
+        Return retVal
+
+    End Function
+
+    Public Function GetSignature(prmUserID As String) As IO.MemoryStream
+        Dim jmStream As IO.MemoryStream = Nothing
+        Dim dr As DataReader = New DataReader
+        dr.Connect("Select SIGIMG from GALGEN.GENSIG where SIGUSR = ?", prmUserID)
+        If dr.HasRows Then
+            dr.Read()
+            Dim jArray() As Byte = dr.GetBytes("SIGIMG")
+            Dim TempFile As String = GetTempFolder(True) & "JITemp" & FreeFile() & ".tmp"
+            Dim jArray2() As Byte
+            IO.File.WriteAllBytes(TempFile, jArray)
+            Dim DecryptedFile As String = DecryptDoc(TempFile, True)
+            jArray2 = IO.File.ReadAllBytes(DecryptedFile)
+            jmStream = New IO.MemoryStream(jArray2)
+            Try
+                IO.File.Delete(TempFile)
+            Catch ex As Exception
+
+            End Try
+            Try
+                IO.File.Delete(DecryptedFile)
+            Catch ex As Exception
+
+            End Try
+        End If
+        dr.Close()
+        dr.Dispose()
+        dr = Nothing
+        Return jmStream
+    End Function
+
+    Public Sub New()
+        CreateKeys(jmTestWord)
+    End Sub
+#Region "IDisposable Support"
+    ' This code added by Visual Basic to correctly implement the disposable pattern.
+    Protected Overridable Sub Dispose(disposing As Boolean)
+        If Not Me.disposedValue Then
+            If disposing Then
+                Array.Clear(KeyWord, 0, KeyWord.GetUpperBound(0))
+                Array.Clear(IVWord, 0, IVWord.GetUpperBound(0))
+                KeyWord = Nothing
+                IVWord = Nothing
+            End If
+        End If
+        Me.disposedValue = True
+    End Sub
+
+    ' This code added by Visual Basic to correctly implement the disposable pattern.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ' Do not change this code.  Put cleanup code in Dispose(disposing As Boolean) above.
+        Me.Dispose(True)
+        GC.SuppressFinalize(Me)
+    End Sub
+#End Region
+
+End Class
