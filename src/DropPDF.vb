@@ -215,10 +215,10 @@ Friend Class DropPDF
                 If Not HasCaseNumField Then
                     If pdfDoc.Form.Fields.Item(i).Name.ToLower.IndexOf("casenumber") > 0 _
                          Or pdfDoc.Form.Fields.Item(i).Name.ToLower.IndexOf("case number") > 0 Then
-                        ' When the next field's name also contains "case number", this field is
-                        ' passed over. The flag stays set for the rest of the loop, so tiers two
+                        ' When the next field's name, the last field's too, contains "case number", this
+                        ' field is passed over. The flag stays set for the rest of the loop, so tiers two
                         ' and three stay off from then on.
-                        If i + 1 < pdfDoc.Form.Fields.Count - 1 Then
+                        If i + 1 < pdfDoc.Form.Fields.Count Then
                             If pdfDoc.Form.Fields.Item(i + 1).Name.ToLower.IndexOf("case number") > 0 Then
                                 CaseNumFldIndexChg = True
                             End If

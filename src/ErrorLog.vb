@@ -132,10 +132,9 @@ Public Module ErrorLog
 
         strDesktopDir &= "\PCJIMS Drop Box Dump Files\"
 
-        ' The .txt and .jpg share this stem so the pair can be matched. hh is the 12-hour clock,
-        ' so 14:05:09 and 02:05:09 both give 020509. FileMode.Create then replaces any dump
-        ' already holding that name.
-        Dim strDumpFileNameNoExt As String = String.Format("OBVOTIXDump_{0:yyyyMMdd}_{0:hhmmss}", Now)
+        ' The .txt and .jpg share this stem so the pair can be matched. HH is the 24-hour clock,
+        ' so 14:05:09 and 02:05:09 give different names.
+        Dim strDumpFileNameNoExt As String = String.Format("OBVOTIXDump_{0:yyyyMMdd}_{0:HHmmss}", Now)
         Dim strDumpFile As String = IO.Path.Combine(strDesktopDir, strDumpFileNameNoExt & ".txt")
         Dim strImgDumpFile As String = IO.Path.Combine(strDesktopDir, strDumpFileNameNoExt & ".jpg")
 

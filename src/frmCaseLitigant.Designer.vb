@@ -32,7 +32,7 @@ Partial Class frmCaseLitigant
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmCaseLitigant))
         Me.CaseNum = New OBVOTIXCaseNumberControls.OBVOTIXCaseNumber()
         Me.lblCaseNum = New System.Windows.Forms.Label()
-        Me.grd = New OBVOTIXGrid.OBVOTIXGrid()
+        Me.grd = New OBVOTIX.OBVOTIXGrid()
         Me.lblLitigant = New System.Windows.Forms.Label()
         Me.btnSave = New System.Windows.Forms.Button()
         Me.btnCancel = New System.Windows.Forms.Button()
@@ -154,7 +154,7 @@ Partial Class frmCaseLitigant
     End Sub
     Friend WithEvents CaseNum As OBVOTIXCaseNumberControls.OBVOTIXCaseNumber
     Friend WithEvents lblCaseNum As System.Windows.Forms.Label
-    Friend WithEvents grd As OBVOTIXGrid.OBVOTIXGrid
+    Friend WithEvents grd As OBVOTIX.OBVOTIXGrid
     Friend WithEvents lblLitigant As System.Windows.Forms.Label
     Friend WithEvents btnSave As System.Windows.Forms.Button
     Friend WithEvents btnCancel As System.Windows.Forms.Button

@@ -182,7 +182,7 @@ Friend Class frmCaseLitigant
     End Sub
 
     Private Sub frmCaseLitigant_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
-        OBVOTIXSharedModules.ScreenPos.CheckScreenPos(Me, False, True, True, True)
+        ScreenPos.CheckScreenPos(Me, False, True, True, True)
     End Sub
 
     Private Sub frmCaseLitigant_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -211,7 +211,7 @@ Friend Class frmCaseLitigant
     End Sub
 
     Private Sub frmCaseLitigant_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
-        OBVOTIXSharedModules.ScreenPos.SaveScreenPos(Me)
+        ScreenPos.SaveScreenPos(Me)
         ' CourtCase is Nothing when no case number was ever looked up.
         If CourtCase Is Nothing Then Exit Sub
         CourtCase.Dispose()

@@ -1,0 +1,7 @@
+Public Module WindowsUser
+
+    Public Function GetUserID() As String
+        Return Environment.UserName.ToUpper
+    End Function
+
+End Module
