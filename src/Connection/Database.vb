@@ -30,7 +30,7 @@ Namespace Connection
             Return "Driver={PostgreSQL Unicode};Server=" & RegistryFunctions.GetSetting(AppName, "Server", "HOST", "127.0.0.1") &
                 ";Port=" & RegistryFunctions.GetSetting(AppName, "Server", "PORT", "5432") &
                 ";Database=" & RegistryFunctions.GetSetting(AppName, "Server", "DATABASE", "pcjims") &
-                ";Uid={" & prmUser & "};Pwd={" & prmPassword & "};"
+                ";Uid=" & prmUser & ";Pwd=" & prmPassword & ";"
         End Function
 
         ''' <summary>
@@ -59,7 +59,7 @@ Namespace Connection
         End Function
 
         Private Shared Function FailureReason(ByVal ex As OdbcException) As String
-            If ex.Message.Contains("password authentication failed") OrElse ex.Message.Contains("does not exist") Then
+            If ex.Message.Contains("password authentication failed") Then
                 Return "The user ID or password is not correct."
             End If
             Return "The court database server could not be reached." & vbCrLf & vbCrLf & ex.Message

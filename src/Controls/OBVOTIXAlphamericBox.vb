@@ -1,5 +1,6 @@
 ''' <summary>
-''' A text box that takes letters, digits and spaces, and periods when AllowPeriods is set.
+''' A text box that takes letters, digits, spaces and punctuation such as - / ' &amp; ( ), but
+''' periods only when AllowPeriods is set, and no symbols (+ = &lt; &gt; | ~ ^ $ and the like).
 ''' CharacterCasing and MaxLength are the text box's own. A FormatString, when set, is applied to
 ''' the text (as String.Format's format with the text as {0}) when the user leaves the box.
 ''' </summary>
@@ -18,8 +19,8 @@ Public Class OBVOTIXAlphamericBox
 
     ''' <summary>True when the character may be typed into this box.</summary>
     Friend Function IsAllowed(ByVal prmChar As Char) As Boolean
-        Return Char.IsLetterOrDigit(prmChar) OrElse prmChar = " "c OrElse Char.IsControl(prmChar) _
-            OrElse (AllowPeriods AndAlso prmChar = "."c)
+        If prmChar = "."c Then Return AllowPeriods
+        Return Char.IsLetterOrDigit(prmChar) OrElse prmChar = " "c OrElse Char.IsPunctuation(prmChar) OrElse Char.IsControl(prmChar)
     End Function
 
     Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)

@@ -38,6 +38,8 @@ Public Class OBVOTIXLogin
         btnLogin.SetBounds(8, 104, 208, 25)
         btnLogin.Anchor = txtUserID.Anchor
 
+        ' Sized before the boxes are added, so their anchors keep them inside it.
+        Me.Size = New Size(225, 140)
         Me.Controls.AddRange(New Control() {lblUserID, txtUserID, lblPassword, txtPassword, btnLogin})
     End Sub
 
