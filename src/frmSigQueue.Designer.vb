@@ -92,6 +92,10 @@ Partial Class frmSigQueue
         Me.mnuPopUpGridSendInbox.Size = New System.Drawing.Size(147, 22)
         Me.mnuPopUpGridSendInbox.Text = "Send to Inbox"
         '
+        'tmr
+        '
+        Me.tmr.Interval = 10000
+        '
         'btnExit
         '
         Me.btnExit.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _

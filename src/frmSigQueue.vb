@@ -455,6 +455,7 @@ Friend Class frmSigQueue
             ' a separator, as in "X:\Repo\" giving "X:\Repo\DROP_BOX".
             RepositoryPath = GetRepositoryPath() & "DROP_BOX"
             LoadGrid()
+            tmr.Enabled = True
             ' Drag handlers are attached only when the repository is reachable; otherwise the grid
             ' stays empty and ignores drops.
             grd.DropMode = DropModeEnum.Manual

@@ -59,7 +59,7 @@ Namespace OBVOTIXCaseNumberControls
                 Return txtType.Text.Trim()
             End Get
             Set(ByVal value As String)
-                txtType.Text = If(value, "").Trim()
+                txtType.Text = If(value, "").Trim().ToUpper()
             End Set
         End Property
 

@@ -6,10 +6,10 @@ Public Class OBVOTIXLogin
     Inherits UserControl
 
     Private lblUserID As Label
-    Private WithEvents txtUserID As TextBox
+    Friend WithEvents txtUserID As TextBox
     Private lblPassword As Label
-    Private WithEvents txtPassword As TextBox
-    Private WithEvents btnLogin As Button
+    Friend WithEvents txtPassword As TextBox
+    Friend WithEvents btnLogin As Button
 
     Public Event Login(ByVal sender As Object, ByVal e As LoginEventArgs)
 

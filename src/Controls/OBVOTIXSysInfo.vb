@@ -32,6 +32,7 @@ Public Class OBVOTIXSysInfo
         txtSystem.SetBounds(8, 112, 434, 120)
         txtSystem.Multiline = True
         txtSystem.ReadOnly = True
+        txtSystem.TabStop = False
         txtSystem.ScrollBars = ScrollBars.Vertical
         txtSystem.Text = SystemDescription()
         lblDisclaimer.SetBounds(8, 240, 434, 60)

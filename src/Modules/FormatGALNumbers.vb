@@ -7,7 +7,7 @@ Public Module FormatGALNumbers
     Public Function FormatCaseNumber(ByVal prmCaseYear As Short, ByVal prmCaseType As String, ByVal prmCaseSequence As Integer, _
                                      ByVal prmLitType As String, ByVal prmLitNum As Short, ByVal prmSeparators As Boolean) As String
         Dim strSep As String = If(prmSeparators, "-", "")
-        Dim strCaseNum As String = prmCaseYear.ToString("0000") & strSep & prmCaseType.Trim & strSep & prmCaseSequence.ToString("000000")
+        Dim strCaseNum As String = prmCaseYear.ToString("0000") & strSep & If(prmCaseType, "").Trim & strSep & prmCaseSequence.ToString("000000")
         If Not String.IsNullOrEmpty(prmLitType) Then strCaseNum &= strSep & prmLitType.Trim & prmLitNum.ToString("00")
         Return strCaseNum
     End Function

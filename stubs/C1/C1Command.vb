@@ -20,29 +20,12 @@ Namespace C1.Win.C1Command
     Public Class C1DockingTabPage
         Inherits TabPage
 
-        Private propCaptionText As String = ""
-        Private propTabForeColor As Color = SystemColors.ControlText
-
-        Public Property CaptionText() As String
-            Get
-                Return propCaptionText
-            End Get
-            Set(ByVal value As String)
-                propCaptionText = value
-            End Set
-        End Property
+        Public Property CaptionText As String = ""
 
         ''' <summary>
         ''' The colour of the tab's text (used when the tabs are drawn here, with CanCloseTabs).
         ''' </summary>
-        Public Property TabForeColor() As Color
-            Get
-                Return propTabForeColor
-            End Get
-            Set(ByVal value As Color)
-                propTabForeColor = value
-            End Set
-        End Property
+        Public Property TabForeColor As Color = SystemColors.ControlText
     End Class
 
     Public Class C1DockingTab
@@ -52,11 +35,6 @@ Namespace C1.Win.C1Command
         Private Const jmCloseSize As Integer = 9
 
         Private propCanCloseTabs As Boolean
-        Private propTabSizeMode As TabSizeModeEnum
-        Private propTabStyle As TabStyleEnum
-        Private propTabsSpacing As Integer
-        Private propVisualStyle As VisualStyle
-        Private propVisualStyleBase As VisualStyle
 
         Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
         End Sub
@@ -82,50 +60,11 @@ Namespace C1.Win.C1Command
             End Set
         End Property
 
-        Public Property TabSizeMode() As TabSizeModeEnum
-            Get
-                Return propTabSizeMode
-            End Get
-            Set(ByVal value As TabSizeModeEnum)
-                propTabSizeMode = value
-            End Set
-        End Property
-
-        Public Property TabStyle() As TabStyleEnum
-            Get
-                Return propTabStyle
-            End Get
-            Set(ByVal value As TabStyleEnum)
-                propTabStyle = value
-            End Set
-        End Property
-
-        Public Property TabsSpacing() As Integer
-            Get
-                Return propTabsSpacing
-            End Get
-            Set(ByVal value As Integer)
-                propTabsSpacing = value
-            End Set
-        End Property
-
-        Public Property VisualStyle() As VisualStyle
-            Get
-                Return propVisualStyle
-            End Get
-            Set(ByVal value As VisualStyle)
-                propVisualStyle = value
-            End Set
-        End Property
-
-        Public Property VisualStyleBase() As VisualStyle
-            Get
-                Return propVisualStyleBase
-            End Get
-            Set(ByVal value As VisualStyle)
-                propVisualStyleBase = value
-            End Set
-        End Property
+        Public Property TabSizeMode As TabSizeModeEnum
+        Public Property TabStyle As TabStyleEnum
+        Public Property TabsSpacing As Integer
+        Public Property VisualStyle As VisualStyle
+        Public Property VisualStyleBase As VisualStyle
 
         ''' <summary>
         ''' Where the x of a tab is drawn: at the right end of the tab, centred on its height.

@@ -53,33 +53,15 @@ Namespace C1.Win.C1FlexGrid
     ''' What lies under a point of the grid: a data cell, a column header or nothing.
     ''' </summary>
     Public Class HitTestInfo
-        Private propType As HitTestTypeEnum
-        Private propRow As Integer
-        Private propColumn As Integer
-
         Public Sub New(ByVal prmType As HitTestTypeEnum, ByVal prmRow As Integer, ByVal prmColumn As Integer)
-            propType = prmType
-            propRow = prmRow
-            propColumn = prmColumn
+            Type = prmType
+            Row = prmRow
+            Column = prmColumn
         End Sub
 
-        Public ReadOnly Property Type() As HitTestTypeEnum
-            Get
-                Return propType
-            End Get
-        End Property
-
-        Public ReadOnly Property Row() As Integer
-            Get
-                Return propRow
-            End Get
-        End Property
-
-        Public ReadOnly Property Column() As Integer
-            Get
-                Return propColumn
-            End Get
-        End Property
+        Public ReadOnly Property Type As HitTestTypeEnum
+        Public ReadOnly Property Row As Integer
+        Public ReadOnly Property Column As Integer
     End Class
 
     Public Class CellRange
@@ -111,17 +93,11 @@ Namespace C1.Win.C1FlexGrid
     Public Class RangeEventArgs
         Inherits EventArgs
 
-        Private propNewRange As CellRange
-
         Public Sub New(ByVal prmNewRange As CellRange)
-            propNewRange = prmNewRange
+            NewRange = prmNewRange
         End Sub
 
-        Public ReadOnly Property NewRange() As CellRange
-            Get
-                Return propNewRange
-            End Get
-        End Property
+        Public ReadOnly Property NewRange As CellRange
     End Class
 
     ''' <summary>
@@ -274,8 +250,6 @@ Namespace C1.Win.C1FlexGrid
     Public Class GridTree
         Private mGrid As C1FlexGrid
         Private propColumn As Integer = -1
-        Private propLineColor As Color = SystemColors.ButtonShadow
-        Private propStyle As TreeStyleFlags
 
         Friend Sub New(ByVal prmGrid As C1FlexGrid)
             mGrid = prmGrid
@@ -294,23 +268,9 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        Public Property LineColor() As Color
-            Get
-                Return propLineColor
-            End Get
-            Set(ByVal value As Color)
-                propLineColor = value
-            End Set
-        End Property
+        Public Property LineColor As Color = SystemColors.ButtonShadow
 
-        Public Property Style() As TreeStyleFlags
-            Get
-                Return propStyle
-            End Get
-            Set(ByVal value As TreeStyleFlags)
-                propStyle = value
-            End Set
-        End Property
+        Public Property Style As TreeStyleFlags
 
         ''' <summary>
         ''' Sorts the nodes of level prmLevel among their siblings by the text of columns prmCol1
@@ -327,11 +287,8 @@ Namespace C1.Win.C1FlexGrid
         Private Const jmIndent As Integer = 12
 
         Private propColumnInfo As String = ""
-        Private propStyleInfo As String = ""
         Private propSelectionMode As SelectionModeEnum
-        Private propVisualStyle As VisualStyle
         Private propDropMode As DropModeEnum
-        Private propUseCompatibleTextRendering As Boolean
         Private mFixed As Integer = 1
         Private mPendingRows As Integer = -1
         Private mMouseRow As Integer = -1
@@ -438,32 +395,10 @@ Namespace C1.Win.C1FlexGrid
         ''' <summary>
         ''' Kept as given; this stand-in draws its own plain style.
         ''' </summary>
-        Public Property StyleInfo() As String
-            Get
-                Return propStyleInfo
-            End Get
-            Set(ByVal value As String)
-                propStyleInfo = value
-            End Set
-        End Property
+        Public Property StyleInfo As String = ""
 
-        Public Property VisualStyle() As VisualStyle
-            Get
-                Return propVisualStyle
-            End Get
-            Set(ByVal value As VisualStyle)
-                propVisualStyle = value
-            End Set
-        End Property
-
-        Public Property UseCompatibleTextRendering() As Boolean
-            Get
-                Return propUseCompatibleTextRendering
-            End Get
-            Set(ByVal value As Boolean)
-                propUseCompatibleTextRendering = value
-            End Set
-        End Property
+        Public Property VisualStyle As VisualStyle
+        Public Property UseCompatibleTextRendering As Boolean
 
         ''' <summary>
         ''' ListBox selects whole rows, several at a time; Cell selects one cell.
