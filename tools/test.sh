@@ -5,7 +5,8 @@
 set -u
 cd "$(dirname "$0")/.."
 export PCJIMS_DB_PORT="${PCJIMS_DB_PORT:-55432}"
-export MONO_IOMAP=all
+export MONO_IOMAP=all LANG=en_US.UTF-8
+unset LC_ALL
 results="$(mktemp -d)"
 bash db/sampledb.sh start "$PCJIMS_DB_PORT" || { echo "could not start the sample database"; exit 1; }
 trap 'bash db/sampledb.sh stop "$PCJIMS_DB_PORT" >/dev/null 2>&1' EXIT

@@ -59,7 +59,7 @@ Namespace Connection
         End Function
 
         Private Shared Function FailureReason(ByVal ex As OdbcException) As String
-            If ex.Message.Contains("password authentication failed") Then
+            If ex.Message.Contains("password") Then
                 Return "The user ID or password is not correct."
             End If
             Return "The court database server could not be reached." & vbCrLf & vbCrLf & ex.Message

@@ -65,7 +65,7 @@ Public Class OBVOTIXSessionInfo
             RegistryFunctions.GetSetting(AppName, "Server", "PORT", "5432") & vbCrLf & vbCrLf &
             "Database:  " & RegistryFunctions.GetSetting(AppName, "Server", "DATABASE", "pcjims") & vbCrLf & vbCrLf &
             "Since:  " & SignedInAt.ToString("g") & vbCrLf & vbCrLf &
-            "Signs out after " & TimeOutMinutes() & " minutes without use."
+            "Closes after " & TimeOutMinutes() & " minute(s) without keyboard or mouse use."
     End Sub
 
     Friend Function TimeOutMinutes() As Double
