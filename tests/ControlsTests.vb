@@ -105,15 +105,16 @@ Public Class ControlsTests
     <Fact>
     Public Sub SignedIn_InactivityTimeOutClosesTheMainWindow()
         Dim frm As frmMain = SignedInMain()
+        Dim dblMinutes As Double = frm.SessionInfo.TimeOutMinutes()
         ' Key and mouse messages restart the idle clock; the time-out comes only after the set time.
-        frm.SessionInfo.LastActivity = Now.AddMinutes(-29)
+        frm.SessionInfo.LastActivity = Now.AddMinutes(1 - dblMinutes)
         CType(frm.SessionInfo, IMessageFilter).PreFilterMessage(Message.Create(IntPtr.Zero, &H200, IntPtr.Zero, IntPtr.Zero))
         Assert.InRange(frm.SessionInfo.LastActivity, Now.AddSeconds(-5), Now)
-        frm.SessionInfo.LastActivity = Now.AddMinutes(-29)
+        frm.SessionInfo.LastActivity = Now.AddMinutes(1 - dblMinutes)
         frm.SessionInfo.CheckIdle()
         Assert.False(frm.IsDisposed)
 
-        frm.SessionInfo.LastActivity = Now.AddMinutes(-31)
+        frm.SessionInfo.LastActivity = Now.AddMinutes(-1 - dblMinutes)
         frm.SessionInfo.CheckIdle()
         Application.DoEvents()
         Assert.True(frm.IsDisposed)

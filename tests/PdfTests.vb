@@ -113,7 +113,7 @@ Public Class PdfTests
         Dim strBlank As String = PdfFiles.TextPdf("blank.pdf", {})
         Dim strSaved As String = RegistryFunctions.GetSetting(jmAppName, "Config", "REPOSITORYPATH", "")
         Try
-            RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", IO.Path.GetDirectoryName(strBlank) & "\")
+            RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", IO.Path.GetDirectoryName(strBlank) & IO.Path.DirectorySeparatorChar)
             Using TestSupport.AnswerDialogs("OK")
                 Assert.False(DropFile.DroppedFile(strBlank, False, "", False, False))
                 Assert.Contains(TestSupport.SeenDialogs, Function(s) s.Contains(jmNoTextMsg))

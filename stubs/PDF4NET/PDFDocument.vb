@@ -1,7 +1,6 @@
 ' Stand-in replacement for the commercial PDF4NET library (O2S.Components.PDF4NET), built on
 ' PdfPig. It holds only the members the program calls.
 Imports O2S.Components.PDF4NET.PDFFile
-Imports UglyToad.PdfPig
 Imports UglyToad.PdfPig.AcroForms
 Imports UglyToad.PdfPig.Writer
 

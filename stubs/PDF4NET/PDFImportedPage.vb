@@ -2,7 +2,7 @@
 ' PdfPig. It holds only the members the program calls.
 Imports O2S.Components.PDF4NET.Graphics
 Imports O2S.Components.PDF4NET.Graphics.Fonts
-Imports UglyToad.PdfPig
+Imports UglyToad.PdfPig.Content
 Imports UglyToad.PdfPig.Core
 Imports UglyToad.PdfPig.Fonts.Standard14Fonts
 Imports UglyToad.PdfPig.Writer
@@ -44,29 +44,28 @@ Namespace O2S.Components.PDF4NET.PDFFile
         ''' font size between two letters reads as a space.
         ''' </summary>
         Public Function ExtractText() As String
-            Dim lines As New List(Of String)
-            Dim line As New Text.StringBuilder
-            Dim lineY As Double
-            Dim lastEnd As Double
-            Dim sorted = Source.GetPage(Number).Letters _
-                .OrderByDescending(Function(l) Math.Round(l.StartBaseLine.Y)) _
-                .ThenBy(Function(l) l.StartBaseLine.X).ToList()
-            For Each letter In sorted
-                If line.Length > 0 AndAlso Math.Abs(letter.StartBaseLine.Y - lineY) > 1 Then
-                    lines.Add(line.ToString)
-                    line.Clear()
+            Dim lines As New List(Of List(Of Letter))
+            For Each item In Source.GetPage(Number).Letters.OrderByDescending(Function(l) l.StartBaseLine.Y)
+                If lines.Count = 0 OrElse lines.Last()(0).StartBaseLine.Y - item.StartBaseLine.Y > 1 Then
+                    lines.Add(New List(Of Letter))
                 End If
-                If line.Length = 0 Then
-                    lineY = letter.StartBaseLine.Y
-                ElseIf letter.StartBaseLine.X - lastEnd > letter.PointSize / 4 _
+                lines.Last().Add(item)
+            Next
+            Return String.Join(Environment.NewLine, lines.Select(AddressOf LineText))
+        End Function
+
+        Private Shared Function LineText(ByVal letters As List(Of Letter)) As String
+            Dim line As New Text.StringBuilder
+            Dim lastEnd As Double
+            For Each item In letters.OrderBy(Function(l) l.StartBaseLine.X)
+                If line.Length > 0 AndAlso item.StartBaseLine.X - lastEnd > item.PointSize / 4 _
                     AndAlso Not Char.IsWhiteSpace(line.Chars(line.Length - 1)) Then
                     line.Append(" ")
                 End If
-                line.Append(letter.Value)
-                lastEnd = letter.EndBaseLine.X
+                line.Append(item.Value)
+                lastEnd = item.EndBaseLine.X
             Next
-            If line.Length > 0 Then lines.Add(line.ToString)
-            Return String.Join(Environment.NewLine, lines)
+            Return line.ToString
         End Function
     End Class
 
