@@ -176,7 +176,7 @@ CREATE TABLE galque.submit (
     sbmchgtim   integer     NOT NULL DEFAULT 0
 );
 
--- The single-row counter that hands out SBMKEY.
+-- The single-row counter that hands out SBMKEY (KEYNUM may be NULL: the program reads it with IfNull).
 CREATE TABLE galque.submitkey (
     keynum      integer
 );
