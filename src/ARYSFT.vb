@@ -1,4 +1,4 @@
-' Stand-in for the program's missing class: the court's own record in GALCRT.ARYSFT.
+' The program's own class: the court's own record in GALCRT.ARYSFT.
 
 ''' <summary>The clerk's name and the county's name, read once when created.</summary>
 Friend Class ARYSFT

@@ -1,4 +1,4 @@
-' Stand-in for the program's missing module: the court database server's current date and time.
+' The program's own module: the court database server's current date and time.
 
 ''' <summary>
 ''' Reads the date and time from the database server, so every workstation files by the same

@@ -6,6 +6,9 @@ set -u
 cd "$(dirname "$0")/.."
 export PCJIMS_DB_PORT="${PCJIMS_DB_PORT:-55432}"
 export MONO_IOMAP=all LANG=en_US.UTF-8
+# The tests' settings (Mono keeps them under $HOME) and desktop dump files stay apart from the user's.
+export DOTNET_CLI_HOME="${DOTNET_CLI_HOME:-$HOME}" NUGET_PACKAGES="${NUGET_PACKAGES:-$HOME/.nuget/packages}"
+export HOME="$(mktemp -d)"
 unset LC_ALL
 results="$(mktemp -d)"
 bash db/sampledb.sh start "$PCJIMS_DB_PORT" || { echo "could not start the sample database"; exit 1; }

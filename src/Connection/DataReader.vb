@@ -1,4 +1,4 @@
-' Stand-in for the program's missing data layer: runs one SQL statement at a time on the
+' The program's data layer (OBVOTIX.Connection), over PostgreSQL: runs one SQL statement at a time on the
 ' signed-in session (Database.Open) and keeps its rows for reading by column name.
 Imports System.Data.Odbc
 Imports System.Text.RegularExpressions

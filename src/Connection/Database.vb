@@ -1,4 +1,4 @@
-' Stand-in for the program's missing data layer: the sign-in session with the court database,
+' The program's data layer (OBVOTIX.Connection), over PostgreSQL: the sign-in session with the court database,
 ' reached over ODBC (psqlODBC) instead of the original DB2 for i server.
 Imports System.Data.Odbc
 

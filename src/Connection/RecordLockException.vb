@@ -1,4 +1,4 @@
-' Stand-in for the program's missing data layer: raised when a row lock can't be had.
+' The program's data layer (OBVOTIX.Connection), over PostgreSQL: raised when a row lock can't be had.
 Namespace Connection
 
     ''' <summary>A row another session holds locked could not be locked in time.</summary>

@@ -1,4 +1,4 @@
-' Stand-in for the program's missing data layer: the small Change Password dialog
+' The program's data layer (OBVOTIX.Connection), over PostgreSQL: the small Change Password dialog
 ' (Technical > Other > Change Password) that Database.ChangePassword shows.
 Imports System.Data.Odbc
 

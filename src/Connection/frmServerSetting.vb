@@ -1,4 +1,4 @@
-' Stand-in for the program's missing data layer: the small Server Setting dialog
+' The program's data layer (OBVOTIX.Connection), over PostgreSQL: the small Server Setting dialog
 ' (Technical > Other > Server Setting) that Database.ChangeConnection shows.
 
 Namespace Connection
