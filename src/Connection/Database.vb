@@ -18,6 +18,13 @@ Namespace Connection
         Private previous As OdbcConnection
         Private propUserID As String
 
+        ''' <summary>The user the session signed in as.</summary>
+        Public ReadOnly Property UserID() As String
+            Get
+                Return propUserID
+            End Get
+        End Property
+
         ''' <summary>The Boolean is kept for the callers' form; it changes nothing.</summary>
         Public Sub New(ByVal prmConnectLater As Boolean)
         End Sub

@@ -52,15 +52,7 @@ Public Class OBVOTIXSessionInfo
     End Property
 
     Private Sub ShowSession()
-        Dim SignedInUser As String
-
-        Using dr As New Connection.DataReader()
-            dr.Connect("Select current_user As SIGNEDIN")
-            dr.Read()
-            SignedInUser = dr.GetString("SIGNEDIN")
-        End Using
-
-        lblSession.Text = "Signed in as:  " & SignedInUser & vbCrLf & vbCrLf &
+        lblSession.Text = "Signed in as:  " & propDatabase.UserID & vbCrLf & vbCrLf &
             "Server:  " & RegistryFunctions.GetSetting(AppName, "Server", "HOST", "127.0.0.1") & ", port " &
             RegistryFunctions.GetSetting(AppName, "Server", "PORT", "5432") & vbCrLf & vbCrLf &
             "Database:  " & RegistryFunctions.GetSetting(AppName, "Server", "DATABASE", "pcjims") & vbCrLf & vbCrLf &
