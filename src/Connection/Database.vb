@@ -29,14 +29,23 @@ Namespace Connection
         Public Sub New(ByVal prmConnectLater As Boolean)
         End Sub
 
+        Private Shared ReadOnly ServerDefaults As New Dictionary(Of String, String) From {
+            {"HOST", "127.0.0.1"}, {"PORT", "5432"}, {"DATABASE", "pcjims"}}
+
         ''' <summary>
-        ''' The ODBC connection string for the configured server (Server settings HOST, PORT,
-        ''' DATABASE).
+        ''' A Server setting (HOST, PORT or DATABASE); by default this machine's sample database.
+        ''' </summary>
+        Friend Shared Function ServerSetting(ByVal prmKey As String) As String
+            Return RegistryFunctions.GetSetting(AppName, "Server", prmKey, ServerDefaults(prmKey))
+        End Function
+
+        ''' <summary>
+        ''' The ODBC connection string for the configured server.
         ''' </summary>
         Friend Shared Function ConnectionString(ByVal prmUser As String, ByVal prmPassword As String) As String
-            Return "Driver={PostgreSQL Unicode};Server=" & RegistryFunctions.GetSetting(AppName, "Server", "HOST", "127.0.0.1") &
-                ";Port=" & RegistryFunctions.GetSetting(AppName, "Server", "PORT", "5432") &
-                ";Database=" & RegistryFunctions.GetSetting(AppName, "Server", "DATABASE", "pcjims") &
+            Return "Driver={PostgreSQL Unicode};Server=" & ServerSetting("HOST") &
+                ";Port=" & ServerSetting("PORT") &
+                ";Database=" & ServerSetting("DATABASE") &
                 ";Uid=" & prmUser & ";Pwd=" & prmPassword & ";"
         End Function
 

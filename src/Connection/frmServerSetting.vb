@@ -20,9 +20,9 @@ Namespace Connection
             Me.MinimizeBox = False
             Me.StartPosition = FormStartPosition.CenterParent
             Me.ClientSize = New Size(300, 135)
-            AddField("Server:", txtHost, 12, "HOST", "127.0.0.1")
-            AddField("Port:", txtPort, 40, "PORT", "5432")
-            AddField("Database:", txtDatabase, 68, "DATABASE", "pcjims")
+            AddField("Server:", txtHost, 12, "HOST")
+            AddField("Port:", txtPort, 40, "PORT")
+            AddField("Database:", txtDatabase, 68, "DATABASE")
             btnSave.Text = "&Save"
             btnSave.SetBounds(132, 100, 75, 25)
             btnCancel.Text = "&Cancel"
@@ -33,11 +33,11 @@ Namespace Connection
             Me.CancelButton = btnCancel
         End Sub
 
-        Private Sub AddField(ByVal prmCaption As String, ByVal prmBox As TextBox, ByVal prmTop As Integer, ByVal prmKey As String, ByVal prmDefault As String)
+        Private Sub AddField(ByVal prmCaption As String, ByVal prmBox As TextBox, ByVal prmTop As Integer, ByVal prmKey As String)
             Dim lbl As New Label With {.Text = prmCaption, .AutoSize = True}
             lbl.Location = New Point(12, prmTop + 3)
             prmBox.SetBounds(90, prmTop, 198, 20)
-            prmBox.Text = RegistryFunctions.GetSetting(Database.AppName, "Server", prmKey, prmDefault)
+            prmBox.Text = Database.ServerSetting(prmKey)
             Me.Controls.AddRange(New Control() {lbl, prmBox})
         End Sub
 

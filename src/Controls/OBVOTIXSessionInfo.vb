@@ -53,9 +53,9 @@ Public Class OBVOTIXSessionInfo
 
     Private Sub ShowSession()
         lblSession.Text = "Signed in as:  " & propDatabase.UserID & vbCrLf & vbCrLf &
-            "Server:  " & RegistryFunctions.GetSetting(AppName, "Server", "HOST", "127.0.0.1") & ", port " &
-            RegistryFunctions.GetSetting(AppName, "Server", "PORT", "5432") & vbCrLf & vbCrLf &
-            "Database:  " & RegistryFunctions.GetSetting(AppName, "Server", "DATABASE", "pcjims") & vbCrLf & vbCrLf &
+            "Server:  " & Connection.Database.ServerSetting("HOST") & ", port " &
+            Connection.Database.ServerSetting("PORT") & vbCrLf & vbCrLf &
+            "Database:  " & Connection.Database.ServerSetting("DATABASE") & vbCrLf & vbCrLf &
             "Since:  " & SignedInAt.ToString("g") & vbCrLf & vbCrLf &
             "Closes after " & TimeOutMinutes() & " minute(s) without keyboard or mouse use."
     End Sub
