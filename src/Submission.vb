@@ -403,7 +403,7 @@ Friend Class Submission
 
             ' Source files are deleted only after a successful submission, so a failed batch can
             ' be dropped again.
-            If efNewFiling.CreateSubmission(EFile.SubmissionTypes.jmFiling, "Drag drop filing", "") Then
+            If efNewFiling.CreateSubmission(EFile.SubmissionTypes.jmFiling, "Drag drop filing", strAssignedJudge) Then
                 blnGood = True
                 prmReturnMsg = "The filing has been submitted to the Circuit Clerk"
                 For x As Integer = 1 To prmDocs.Count

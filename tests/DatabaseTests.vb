@@ -97,6 +97,42 @@ Public Class DatabaseTests
     End Sub
 
     ''' <summary>
+    ''' Several documents as one filing with Assign Judge ticked on the lead: the one queue row goes
+    ''' to the judge of the case's coming hearing (as GetJudge gives it), under review.
+    ''' </summary>
+    <Fact>
+    Public Sub DropFiles_AssignsTheJudgeToTheOneSubmission()
+        Dim strLead As String = PdfFiles.TextPdf("lead.pdf", {"Case No. 2023-CF-000123", "MOTION TO DISMISS"}, , "Motion to Dismiss")
+        Dim strRepo As String = IO.Path.GetDirectoryName(strLead)
+        Directory.CreateDirectory(IO.Path.Combine(strRepo, "GALTEMP"))
+        Dim docs As New Collection
+        docs.Add(New EFileDocs With {.OrigLocation = strLead, .Secured = "N"})
+        docs.Add(New EFileDocs With {.OrigLocation = PdfFiles.TextPdf("more.pdf", {"APPEARANCE"}, , "Appearance"), .Secured = "N"})
+        Dim strSaved() As String = {RegistryFunctions.GetSetting(jmAppName, "Config", "REPOSITORYPATH", ""), RegistryFunctions.GetSetting(jmAppName, "Config", "OFFICE", "0")}
+        Try
+            RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", strRepo & IO.Path.DirectorySeparatorChar)
+            RegistryFunctions.SaveSetting(jmAppName, "Config", "OFFICE", "1")
+            Dim strMsg As String = ""
+            Using objSubmit As New Submission, ans As IDisposable = TestSupport.AnswerDialogs()
+                CourtDatabase.SignInSubmission(objSubmit)
+                Assert.True(objSubmit.DropFiles(docs, "clerk", True, strMsg), strMsg)
+            End Using
+        Finally
+            RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", strSaved(0))
+            RegistryFunctions.SaveSetting(jmAppName, "Config", "OFFICE", strSaved(1))
+        End Try
+
+        CourtDatabase.SignIn()
+        Using dr As New DataReader
+            dr.Connect("Select * From GALQUE.SUBMIT Order By SBMKEY Desc")
+            dr.Read()
+            Assert.Equal(2, XDocument.Parse(dr.GetString("SBMXML"))...<Document>.Count)
+            Assert.Equal("RSMITH", dr.GetString("SBMASGUSR"))
+            Assert.Equal(CInt(EFile.EFileStatus.jmUnderReview), dr.GetInteger("SBMSTS"))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' One word must equal a code's keywords; several must all appear, or failing that any one,
     ''' and the code taken is the first whose first keyword is the first word.
     ''' </summary>
