@@ -117,6 +117,9 @@ Public Class ProgramTests
         Dim strStamp As String = Path.GetFileNameWithoutExtension(dump).Substring("OBVOTIXDump_".Length)
         Dim dteStamp As Date = Date.ParseExact(strStamp, "yyyyMMdd_HHmmss", Globalization.CultureInfo.InvariantCulture)
         Assert.InRange(dteStamp, dteBefore.AddSeconds(-1), Now)
+        Using img As Image = Image.FromFile(IO.Path.ChangeExtension(dump, ".jpg"))
+            Assert.True(img.Width > 0)
+        End Using
     End Sub
 
 End Class

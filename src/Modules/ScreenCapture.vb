@@ -14,7 +14,11 @@ Public Module ScreenCapture
                 Dim jpeg As Imaging.ImageCodecInfo = Imaging.ImageCodecInfo.GetImageEncoders().First(Function(c) c.FormatID = Imaging.ImageFormat.Jpeg.Guid)
                 Using prms As New Imaging.EncoderParameters(1)
                     prms.Param(0) = New Imaging.EncoderParameter(Imaging.Encoder.Quality, prmQuality)
-                    bmp.Save(prmFile, jpeg, prms)
+                    ' Through a stream the framework opens, so the path is taken as the program's
+                    ' other file calls take it.
+                    Using fs As New IO.FileStream(prmFile, IO.FileMode.Create)
+                        bmp.Save(fs, jpeg, prms)
+                    End Using
                 End Using
             End Using
         Catch ex As Exception
