@@ -67,6 +67,14 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
+    Public Sub Start_ReopensWhereTheWindowWasClosed()
+        RegistryFunctions.SaveSetting(jmAppName, "ScreenPos\frmMain", "BOUNDS", "40,60,594,790")
+        Using frm As frmMain = ShowMain()
+            Assert.Equal(New Point(40, 60), frm.Location)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SignIn_LicenceCheckRefuses_AndAWrongPasswordIsRefusedByTheDatabase()
         CourtDatabase.UseSampleServer()
         Using frm As frmMain = ShowMain()

@@ -7,7 +7,8 @@ Public Module ScreenPos
     Private Const jmAppName As String = "Talrazo Associates, Ltd\PCJIMSDropBox"
 
     ''' <summary>
-    ''' prmState restores a maximized window; prmLocation and prmSize restore the saved bounds;
+    ''' prmState restores a maximized window (without it, saved bounds are restored in the normal
+    ''' state, whatever state the designer gives); prmLocation and prmSize restore the saved bounds;
     ''' prmKeepOnScreen moves the form back onto the nearest screen's working area.
     ''' </summary>
     Public Sub CheckScreenPos(ByVal prmForm As Form, ByVal prmState As Boolean, ByVal prmLocation As Boolean, _
@@ -15,8 +16,9 @@ Public Module ScreenPos
         Dim strSection As String = "ScreenPos\" & prmForm.Name
         Dim strBounds As String = RegistryFunctions.GetSetting(jmAppName, strSection, "BOUNDS", "")
 
-        If strBounds <> "" AndAlso prmForm.WindowState = FormWindowState.Normal Then
+        If strBounds <> "" AndAlso (Not prmState OrElse prmForm.WindowState = FormWindowState.Normal) Then
             Dim aryBounds() As String = strBounds.Split(","c)
+            prmForm.WindowState = FormWindowState.Normal
             If prmLocation Then prmForm.Location = New Point(CInt(aryBounds(0)), CInt(aryBounds(1)))
             If prmSize AndAlso prmForm.FormBorderStyle = FormBorderStyle.Sizable Then
                 prmForm.Size = New Size(CInt(aryBounds(2)), CInt(aryBounds(3)))
