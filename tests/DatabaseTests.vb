@@ -48,6 +48,33 @@ Public Class DatabaseTests
     End Sub
 
     ''' <summary>
+    ''' Files through a Submission signed in behind the licence check, with prmRepo (given a GALTEMP
+    ''' folder) as office 1's repository; the user's settings are put back afterwards. No dialog may
+    ''' open. Returns the newest GALQUE.SUBMIT row's reader, on the sample user's session.
+    ''' </summary>
+    Private Function FileInRepository(ByVal prmRepo As String, ByVal prmFile As Func(Of Submission, Boolean)) As DataReader
+        Directory.CreateDirectory(IO.Path.Combine(prmRepo, "GALTEMP"))
+        Dim strSaved() As String = {RegistryFunctions.GetSetting(jmAppName, "Config", "REPOSITORYPATH", ""), RegistryFunctions.GetSetting(jmAppName, "Config", "OFFICE", "0")}
+        Try
+            RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", prmRepo & IO.Path.DirectorySeparatorChar)
+            RegistryFunctions.SaveSetting(jmAppName, "Config", "OFFICE", "1")
+            Using objSubmit As New Submission, ans As IDisposable = TestSupport.AnswerDialogs()
+                CourtDatabase.SignInSubmission(objSubmit)
+                Assert.True(prmFile(objSubmit))
+                Assert.Empty(TestSupport.SeenDialogs)
+            End Using
+        Finally
+            RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", strSaved(0))
+            RegistryFunctions.SaveSetting(jmAppName, "Config", "OFFICE", strSaved(1))
+        End Try
+        CourtDatabase.SignIn()
+        Dim dr As New DataReader
+        dr.Connect("Select * From GALQUE.SUBMIT Order By SBMKEY Desc")
+        dr.Read()
+        Return dr
+    End Function
+
+    ''' <summary>
     ''' A criminal case with one litigant is filed without asking: the queue row holds the case,
     ''' the litigant, the judge of the coming hearing and the filing code of the form ID, and the
     ''' encrypted copy in GALTEMP decrypts back to the PDF.
@@ -57,28 +84,10 @@ Public Class DatabaseTests
         Dim strPdf As String = PdfFiles.TextPdf("motion.pdf", {"IN THE CIRCUIT COURT", "Case No. 2023-CF-000123", "MOTION TO DISMISS"}, ,
                                                 "Motion to Dismiss", "FORM_ID CR-102.1")
         Dim strRepo As String = IO.Path.GetDirectoryName(strPdf)
-        Directory.CreateDirectory(IO.Path.Combine(strRepo, "GALTEMP"))
         Dim bytPdf() As Byte = File.ReadAllBytes(strPdf)
-        Dim strSaved() As String = {RegistryFunctions.GetSetting(jmAppName, "Config", "REPOSITORYPATH", ""), RegistryFunctions.GetSetting(jmAppName, "Config", "OFFICE", "0")}
-        Try
-            RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", strRepo & IO.Path.DirectorySeparatorChar)
-            RegistryFunctions.SaveSetting(jmAppName, "Config", "OFFICE", "1")
-            Dim strMsg As String = ""
-            Using objSubmit As New Submission, ans As IDisposable = TestSupport.AnswerDialogs()
-                CourtDatabase.SignInSubmission(objSubmit)
-                Assert.True(objSubmit.DropFile(New DropPDF(strPdf), strPdf, "clerk", True, True, strMsg, False))
-                Assert.Empty(TestSupport.SeenDialogs)
-            End Using
+        Dim strMsg As String = ""
+        Using dr As DataReader = FileInRepository(strRepo, Function(objSubmit) objSubmit.DropFile(New DropPDF(strPdf), strPdf, "clerk", True, True, strMsg, False))
             Assert.Equal("The filing has been submitted to the Circuit Clerk", strMsg)
-        Finally
-            RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", strSaved(0))
-            RegistryFunctions.SaveSetting(jmAppName, "Config", "OFFICE", strSaved(1))
-        End Try
-
-        CourtDatabase.SignIn()
-        Using dr As New DataReader
-            dr.Connect("Select * From GALQUE.SUBMIT Order By SBMKEY Desc")
-            dr.Read()
             Assert.Equal("2023 CF 123 DF 1", String.Join(" ", dr("SBMYER"), dr("SBMTYP"), dr("SBMSEQ"), dr("SBMLTP"), dr("SBMLIT")))
             Assert.Equal("RSMITH", dr.GetString("SBMASGUSR"))
             Assert.Equal(CInt(EFile.EFileStatus.jmUnderReview), dr.GetInteger("SBMSTS"))
@@ -103,29 +112,10 @@ Public Class DatabaseTests
     <Fact>
     Public Sub DropFiles_AssignsTheJudgeToTheOneSubmission()
         Dim strLead As String = PdfFiles.TextPdf("lead.pdf", {"Case No. 2023-CF-000123", "MOTION TO DISMISS"}, , "Motion to Dismiss")
-        Dim strRepo As String = IO.Path.GetDirectoryName(strLead)
-        Directory.CreateDirectory(IO.Path.Combine(strRepo, "GALTEMP"))
         Dim docs As New Collection
         docs.Add(New EFileDocs With {.OrigLocation = strLead, .Secured = "N"})
         docs.Add(New EFileDocs With {.OrigLocation = PdfFiles.TextPdf("more.pdf", {"APPEARANCE"}, , "Appearance"), .Secured = "N"})
-        Dim strSaved() As String = {RegistryFunctions.GetSetting(jmAppName, "Config", "REPOSITORYPATH", ""), RegistryFunctions.GetSetting(jmAppName, "Config", "OFFICE", "0")}
-        Try
-            RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", strRepo & IO.Path.DirectorySeparatorChar)
-            RegistryFunctions.SaveSetting(jmAppName, "Config", "OFFICE", "1")
-            Dim strMsg As String = ""
-            Using objSubmit As New Submission, ans As IDisposable = TestSupport.AnswerDialogs()
-                CourtDatabase.SignInSubmission(objSubmit)
-                Assert.True(objSubmit.DropFiles(docs, "clerk", True, strMsg), strMsg)
-            End Using
-        Finally
-            RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", strSaved(0))
-            RegistryFunctions.SaveSetting(jmAppName, "Config", "OFFICE", strSaved(1))
-        End Try
-
-        CourtDatabase.SignIn()
-        Using dr As New DataReader
-            dr.Connect("Select * From GALQUE.SUBMIT Order By SBMKEY Desc")
-            dr.Read()
+        Using dr As DataReader = FileInRepository(IO.Path.GetDirectoryName(strLead), Function(objSubmit) objSubmit.DropFiles(docs, "clerk", True, ""))
             Assert.Equal(2, XDocument.Parse(dr.GetString("SBMXML"))...<Document>.Count)
             Assert.Equal("RSMITH", dr.GetString("SBMASGUSR"))
             Assert.Equal(CInt(EFile.EFileStatus.jmUnderReview), dr.GetInteger("SBMSTS"))
