@@ -48,7 +48,7 @@ Friend Module DropFile
             OldPath = GetTempLocation() & FileName
 
             'Create a copy in the temp folder if it is different from what was dropped
-            If (File.Exists(prmPath)) Then
+            If (File.Exists(prmPath)) And prmPath <> OldPath Then
                 ' Overwrite is allowed, so dropping a file with the same name again replaces the
                 ' earlier temp copy.
                 File.Copy(prmPath, OldPath, True)

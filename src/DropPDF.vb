@@ -168,7 +168,7 @@ Friend Class DropPDF
         propHasFormFields = pdfDoc.Form.Fields.Count > 0
 
         FirstPageText = FirstPage.ExtractText
-        propHasText = FirstPageText.Length > 0
+        propHasText = FirstPageText.Trim.Length > 0
         If propHasText Then
             Dim SplitHolder() As String
             ' Lines are split on Environment.NewLine, trimmed, and blank ones dropped, so
@@ -255,8 +255,8 @@ Friend Class DropPDF
         Dim i As Integer
         Dim IsHypenated As Boolean
 
-        ' Hyphen form: the first part must be all digits and the second must have no digits. The
-        ' third must be digits, with at most one trailing punctuation mark, which is trimmed. A
+        ' Hyphen form: at least three parts, the first all digits and the second without digits.
+        ' The third must be digits, with at most one trailing punctuation mark, which is trimmed. A
         ' hyphen at index 0 does not count, and such input goes to the space test instead.
         If prmCaseNum.IndexOf("-") > 0 Then
             Dim LastChar As Char
@@ -264,7 +264,7 @@ Friend Class DropPDF
             For i = 0 To aryCaseNum.GetUpperBound(0)
                 aryCaseNum(i) = aryCaseNum(i).Trim
             Next
-            IsHypenated = True
+            IsHypenated = aryCaseNum.Length > 2
             For i = 0 To aryCaseNum(0).Length - 1
                 If Not IsNumeric(aryCaseNum(0).Substring(i, 1)) Then
                     IsHypenated = False
@@ -304,7 +304,7 @@ Friend Class DropPDF
                     propCaseSequence = CType(aryCaseNum(2), Integer)
                 End If
                 'Test for a valid case number
-                If Not CaseNoTest.IsMatch(propCaseYear.ToString & propCaseType & propCaseSequence.ToString) Then
+                If Not CaseNoTest.IsMatch(propCaseYear.ToString("00") & propCaseType & propCaseSequence.ToString) Then
                     propCaseYear = 0
                     propCaseType = ""
                     propCaseSequence = 0
@@ -332,6 +332,8 @@ Friend Class DropPDF
             If propCaseYear = 0 Then
                 'Test for a valid case number
                 If CaseNoTest.IsMatch(prmCaseNum) Then
+                    ' Leading words before the case number are skipped, so the scan starts at its year.
+                    prmCaseNum = prmCaseNum.Substring(CaseNoTest.Match(prmCaseNum).Index)
                     'Minimum case sequence 6 digits
                     'Minimum Case type 1 Character
                     'Minimum case year 2 digits
@@ -368,8 +370,8 @@ Friend Class DropPDF
             End If
         End If
         If propCaseYear > 0 Then
-            ' A year of 10 to 99 becomes 20yy, or 19yy when 20yy would lie after the current year.
-            If propCaseYear.ToString.Length = 2 Then
+            ' A year of 0 to 99 becomes 20yy, or 19yy when 20yy would lie after the current year.
+            If propCaseYear < 100 Then
                 If 2000 + propCaseYear > Now.Year Then
                     propCaseYear = 1900 + propCaseYear
                 Else
@@ -420,9 +422,9 @@ Friend Class DropPDF
                 'Directory produced by The Illinois Supreme Court_Commission On Access To Justice rev 2018
                 StandardizedFormsPos = propDocTitle.ToUpper.IndexOf("ILLINOIS STATEWIDE FORMS")
                 If StandardizedFormsPos < 0 Then
-                    StandardizedFormsPos = propDocTitle.ToUpper.IndexOf("ILLINOIS STANDARDIZD FORMS")
+                    StandardizedFormsPos = propDocTitle.ToUpper.IndexOf("ILLINOIS STANDARDIZED FORMS")
                     If StandardizedFormsPos >= 0 Then
-                        StandardizedFormsPos = StandardizedFormsPos + 25
+                        StandardizedFormsPos = StandardizedFormsPos + 27
                     End If
                 Else
                     StandardizedFormsPos = StandardizedFormsPos + 24
@@ -689,7 +691,9 @@ Friend Class DropPDF
         Try
             pdfDoc = New PDFDocument(prmDocPath)
         Catch ex As Exception
+            ' A file that can't be opened shows why and is left with neither text nor form fields.
             MsgBox(ex.Message)
+            Return
         End Try
 
         'Now set the license key.
@@ -718,12 +722,13 @@ Friend Class DropPDF
     Const StateFormText As String = "This form is approved by the Illinois Supreme Court"
     Const StateAuthor As String = "Commission on Access to Justice"
     ''' <summary>
-    ''' After disposal pdfDoc is Nothing, so the object can no longer draw or save.
+    ''' After disposal pdfDoc is Nothing, as it is for a file that could not be opened, so the
+    ''' object can no longer draw or save.
     ''' </summary>
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
-                pdfDoc.Dispose()
+                If pdfDoc IsNot Nothing Then pdfDoc.Dispose()
                 pdfDoc = Nothing
                 TextLines.Clear()
             End If

@@ -225,6 +225,7 @@ Public Module ErrorLog
                 DeleteFile(strImgDumpFile)
 
             Catch ex As Exception
+                mailMessage.Dispose()
 
                 If bolImgIsValid Then
                     MsgBox("Error sending email - a diagnostic file, " & strDumpFile & " has been saved to your desktop, " & _

@@ -42,15 +42,17 @@ Friend Class IMGFORMIDS
                          prmOldFormID, _
                          prmGRPID)
     End Sub
-    Public Sub Delete(ByVal prmIMGFCID As Integer, _
+    ''' <summary>True when a row was removed.</summary>
+    Public Function Delete(ByVal prmIMGFCID As Integer, _
                       ByVal prmFORMID As String, _
-                      ByVal prmGRPID As String)
+                      ByVal prmGRPID As String) As Boolean
         ' All three key columns must match for a row to be removed.
         adoIMGFORMIDS.Connect(jmSQLDelete, _
                          prmFORMID, _
                          prmGRPID, _
                          prmIMGFCID)
-    End Sub
+        Return adoIMGFORMIDS.RecordsAffected > 0
+    End Function
     Public Sub New()
         adoIMGFORMIDS = New Connection.DataReader
     End Sub

@@ -77,7 +77,7 @@ Module NameSubs
 
         Dim intLoop As Integer
         Dim intFound As Integer
-        Dim strSearches As String = " AKA | AKA/|A K A|A/K/A|A-K-A| NKA | NKA/|N K A|N/K/A|N-K-A| NDA | NDA/N D A|N/D/A|N-D-A| DBA | DBA/D B A|D/B/A|D-B-A"
+        Dim strSearches As String = " AKA | AKA/|A K A|A/K/A|A-K-A| NKA | NKA/|N K A|N/K/A|N-K-A| NDA | NDA/|N D A|N/D/A|N-D-A| DBA | DBA/|D B A|D/B/A|D-B-A"
         Dim strSearchFor() As String = strSearches.Split("|")
 
         For intLoop = 0 To strSearchFor.GetUpperBound(0)

@@ -149,7 +149,7 @@ Friend Class Submission
                         ' If no code contains every word, retry matching codes that contain any
                         ' one of them.
                         If Not rdr.HasRows Then
-                            strSql = " And CASETYPES LIKE ? And"
+                            strSql = " And CASETYPES LIKE ? And ("
                             lstParms = New List(Of Object) From {"%" & prmCaseType & "%"}
                             For i = 0 To aryTextToFind.GetUpperBound(0)
                                 If Not String.IsNullOrEmpty(aryTextToFind(i).Trim) Then
@@ -157,9 +157,9 @@ Friend Class Submission
                                     lstParms.Add("%" & aryTextToFind(i).Trim & "%")
                                 End If
                             Next
-                            ' Drops the trailing "or". The OR terms are not parenthesised, so they
-                            ' follow the SQL precedence of AND over OR.
-                            strSql = strSql.Substring(0, strSql.Length - 2).Trim
+                            ' Drops the trailing "or". The OR terms are parenthesised, so the
+                            ' active, e-file and case type filters hold for each of them.
+                            strSql = strSql.Substring(0, strSql.Length - 2).Trim & ")"
                             rdr.Connect("Select FCDESC,EVTCOD,SECURE,RSENTRY,KEYWORDS from GALIMG.IMGFILECODES Where ACTIVEFLG = 'Y' AND EFILECODE > 0 " & strSql & " Order by FCDESC", lstParms.ToArray)
                         End If
                     End If
@@ -305,6 +305,7 @@ Friend Class Submission
         Dim efNewFiling As EFile
         Dim efNewSubDocument As EFileDocs
         Dim blnGood As Boolean = False
+        Dim lstDroppedFiles As New List(Of String)
 
         If CheckLoggedIn() Then
             strLitType = String.Empty
@@ -316,6 +317,7 @@ Friend Class Submission
                 efNewSubDocument = CType(prmDocs(x), EFileDocs)
                 Dim strData As String = IO.Path.GetFileName(efNewSubDocument.OrigLocation)
                 Dim strTempLoc As String = DropBoxSubs.GetTempLocation & strData
+                lstDroppedFiles.Add(efNewSubDocument.OrigLocation)
                 If IO.File.Exists(efNewSubDocument.OrigLocation) Then
                     ' The PDF is read from a temp copy, and any file of the same name there is
                     ' overwritten. If the source no longer exists, OrigLocation is left as it was.
@@ -326,6 +328,7 @@ Friend Class Submission
                 ' One unreadable file rejects the whole batch before anything is submitted.
                 If Not objPDF.HasFormFields And Not objPDF.HasText Then
                     prmReturnMsg = "One of the files does not have text or form fields"
+                    objPDF.Dispose()
                     Return blnGood
 
                 End If
@@ -335,6 +338,7 @@ Friend Class Submission
                 If x = 1 Then
                     If objPDF.CaseYear = 0 Then
                         If Not OpenForms.CaseAndLitigant(intYear, strCaseType, intSeq, strLitType, intLitNum, strLitigant, efNewSubDocument.OrigLocation, False) Then
+                            objPDF.Dispose()
                             Return blnGood
                         End If
                     Else
@@ -344,6 +348,8 @@ Friend Class Submission
                         objJIMSCase = New JIMSCase(intYear, strCaseType, intSeq)
                         If Not objJIMSCase.JIMSCaseExist Then
                             If Not OpenForms.CaseAndLitigant(intYear, strCaseType, intSeq, strLitType, intLitNum, strLitigant, efNewSubDocument.OrigLocation, False) Then
+                                objPDF.Dispose()
+                                objJIMSCase.Dispose()
                                 Return blnGood
                             End If
                         Else
@@ -352,6 +358,8 @@ Friend Class Submission
                             If TypeOfCase.GetTypeOfCase(strCaseType) = TypeOfCase.CourtCaseType.ctClerkIntakeCriminal Then
                                 If objJIMSCase.Litigants.Count > 1 Then
                                     If Not OpenForms.CaseAndLitigant(intYear, strCaseType, intSeq, strLitType, intLitNum, strLitigant, efNewSubDocument.OrigLocation, False) Then
+                                        objPDF.Dispose()
+                                        objJIMSCase.Dispose()
                                         Return blnGood
                                     End If
                                 Else
@@ -361,6 +369,8 @@ Friend Class Submission
                                 End If
                             Else
                                 If Not OpenForms.CaseAndLitigant(intYear, strCaseType, intSeq, strLitType, intLitNum, strLitigant, efNewSubDocument.OrigLocation, False) Then
+                                    objPDF.Dispose()
+                                    objJIMSCase.Dispose()
                                     Return blnGood
                                 End If
                             End If
@@ -401,14 +411,15 @@ Friend Class Submission
                 objPDF.Dispose()
             Next
 
-            ' Source files are deleted only after a successful submission, so a failed batch can
-            ' be dropped again.
+            ' Source files, the dropped ones and their temp copies, are deleted only after a
+            ' successful submission, so a failed batch can be dropped again.
             If efNewFiling.CreateSubmission(EFile.SubmissionTypes.jmFiling, "Drag drop filing", strAssignedJudge) Then
                 blnGood = True
                 prmReturnMsg = "The filing has been submitted to the Circuit Clerk"
                 For x As Integer = 1 To prmDocs.Count
                     efNewSubDocument = CType(prmDocs(x), EFileDocs)
                     DropBoxSubs.DeleteFile(efNewSubDocument.OrigLocation)
+                    DropBoxSubs.DeleteFile(lstDroppedFiles(x - 1))
                 Next
             Else
                 prmReturnMsg = "The filing FAILED to be submitted to the Circuit Clerk"

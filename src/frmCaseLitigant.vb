@@ -86,6 +86,7 @@ Friend Class frmCaseLitigant
     End Property
 #End Region
     Private Sub LoadCase()
+        If CourtCase IsNot Nothing Then CourtCase.Dispose()
         CourtCase = New JIMSCase(propCaseYear, propCaseType, propCaseSequence)
         ' Once the case exists the case number is locked, so the listed litigants always belong to
         ' the case that is returned.

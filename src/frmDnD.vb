@@ -159,6 +159,7 @@ Public Class frmDnD
         ' The individual tab has TabIndex 0, which tells the two grids apart.
         If tabDD.SelectedTab.TabIndex = jmTabIndividual Then
             If grd.Row > 0 Then
+                If grd.Row <= LastDropRow Then LastDropRow -= 1
                 grd.Rows.Remove(grd.Row)
                 ' Removing a row shortens the grid; when the last row still holds a file, blank
                 ' rows are added back.
@@ -170,18 +171,20 @@ Public Class frmDnD
             If grdMultiDoc.Row > 0 Then
                 Dim intWhatRowDeleteRow As Integer
                 intWhatRowDeleteRow = grdMultiDoc.Row
+                If intWhatRowDeleteRow <= LastMultiDropRow Then LastMultiDropRow -= 1
                 grdMultiDoc.Rows.Remove(grdMultiDoc.Row)
                 ' Deleting the lead promotes the next row to level 0 and renames it if it is a
-                ' placeholder. A placeholder row is appended when the grid no longer ends in one.
+                ' placeholder. After any delete a placeholder row is appended when the grid no
+                ' longer ends in one.
                 If intWhatRowDeleteRow = 1 Then
                     grdMultiDoc.Rows(1).Node.Level = jmLeadDocLevel
                     If grdMultiDoc.ItemString(1, 0) = jmCaptionAddDoc Then
                         grdMultiDoc.ItemString(1, 0) = jmCaptionLeadDoc
                     End If
-                    If Not grdMultiDoc.ItemString(grdMultiDoc.Rows.Count - 1, 0) = jmCaptionAddDoc Then
-                        grdMultiDoc.AddItem(jmCaptionAddDoc, grdMultiDoc.Rows.Count, 1, True)
-                        grdMultiDoc.ProtectCellRange(grdMultiDoc.Rows.Count - 1, 0, grdMultiDoc.Rows.Count - 1, 1)
-                    End If
+                End If
+                If Not grdMultiDoc.ItemString(grdMultiDoc.Rows.Count - 1, 0) = jmCaptionAddDoc Then
+                    grdMultiDoc.AddItem(jmCaptionAddDoc, grdMultiDoc.Rows.Count, 1, True)
+                    grdMultiDoc.ProtectCellRange(grdMultiDoc.Rows.Count - 1, 0, grdMultiDoc.Rows.Count - 1, 1)
                 End If
             End If
         End If
@@ -263,11 +266,14 @@ Public Class frmDnD
         '   again, all successful rows will be removed, regardless.
         For intCntr = grd.Rows.Count - 1 To grd.Rows.Fixed Step -1
             ' Walks backward so that removing a row does not shift the rows still to be checked.
-            ' Blank rows also have FAIL unchecked, so they are removed along with the sent ones.
+            ' Blank rows also have FAIL unchecked, so they are removed along with the sent ones,
+            ' and the grid is padded again below the failed rows that stay.
             If Not grd.CellCheckedBoolean(intCntr, "FAIL") Then
                 grd.RemoveItem(intCntr)
             End If
         Next intCntr
+        LastDropRow = grd.Rows.Count - 1
+        ResetSingleGrid()
 
         Me.Cursor = Cursors.Default
     End Sub
@@ -349,8 +355,8 @@ Public Class frmDnD
                     grd.ItemString(LastDropRow, 0) = objItem.ToString
                     grd.ProtectCell(LastDropRow, 0)
 
-                    ' Once the count passes 20, each file also adds a blank row.
-                    If LastDropRow > 20 Then
+                    ' Once the last row is filled, each file also adds a blank row.
+                    If LastDropRow >= grd.Rows.Count - 1 Then
                         grd.AddItem("")
                     End If
                 Next
@@ -405,9 +411,9 @@ Public Class frmDnD
                     grdMultiDoc.SetCellStyle(LastMultiDropRow, "ASSIGN", grdMultiDoc.DeadStyle)
                 End If
 
-                ' From row 10 on, each file appends another "Additional Document" placeholder at
-                ' level 1, so an empty row is always left to drop into.
-                If LastMultiDropRow >= 10 Then
+                ' Once the last row is filled, each file appends another "Additional Document"
+                ' placeholder at level 1, so an empty row is always left to drop into.
+                If LastMultiDropRow >= grdMultiDoc.Rows.Count - 1 Then
                     grdMultiDoc.AddItem(jmCaptionAddDoc, grdMultiDoc.Rows.Count, 1, True)
                     grdMultiDoc.ProtectCellRange(grdMultiDoc.Rows.Count - 1, 0, grdMultiDoc.Rows.Count - 1, 1)
                 End If

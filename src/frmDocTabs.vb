@@ -14,6 +14,7 @@ Friend Class frmDocTabs
         Dim DocAdded As Boolean = False
 
         AddTab(prmDocPath, prmDocName)
+        DocAdded = True
 
         Return DocAdded
     End Function

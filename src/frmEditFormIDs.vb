@@ -80,7 +80,7 @@ Friend Class frmEditFormIDs
             While ado.Read()
                 Dim FormID As String = ado.GetString("FORMID")
                 ' A conflict is an exact match or a stored ID whose base matches, so "AB.2"
-                ' clashes with a stored "AB.1", while a stored "XAB" found by LIKE does not.
+                ' clashes with a stored "AB.1" or "AB", while a stored "XAB" found by LIKE does not.
                 If FormID = prmFormID Then
                     Unique = False
                     Exit While
@@ -88,10 +88,10 @@ Friend Class frmEditFormIDs
                 dotPos = FormID.IndexOf(".")
                 If dotPos > 0 Then
                     FormID = FormID.Substring(0, dotPos)
-                    If FormID = BaseFormID Then
-                        Unique = False
-                        Exit While
-                    End If
+                End If
+                If FormID = BaseFormID Then
+                    Unique = False
+                    Exit While
                 End If
             End While
         End If
@@ -153,7 +153,6 @@ Friend Class frmEditFormIDs
     Private Sub frmEdit_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ado = New OBVOTIX.Connection.DataReader()
         FormIDs = New IMGFORMIDS()
-        propFormIDModified = False
         EditMode = False
 
         dlblFilingType.Text = propFilingCode
@@ -167,8 +166,9 @@ Friend Class frmEditFormIDs
             OldFormID = propFormID
         End If
 
-        ' This has to follow the text assignments, which raise TextChanged and enable Save, or an
-        ' edited record would open with Save already enabled.
+        ' This has to follow the text assignments, which raise TextChanged, set FormIDModified
+        ' and enable Save, or an edited record would open modified with Save already enabled.
+        propFormIDModified = False
         btnSave.Enabled = False
     End Sub
 

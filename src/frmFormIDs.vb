@@ -220,10 +220,12 @@ Friend Class frmFormIDs
             imgFID = New IMGFORMIDS
             intIDRow = grd.GetNodeRow(grd.Row, C1.Win.C1FlexGrid.NodeTypeEnum.Parent)
             ' The delete is keyed by the parent's IMGFCID, the form ID text and the user's group.
-            ' The grid row is removed afterwards.
-            imgFID.Delete(grd.ItemInteger(intIDRow, "IMGFCID"), grd.ItemString(grd.Row, "FCDESC"), UserGrp)
+            ' The grid row is removed only when the delete removed the record, so another group's
+            ' form ID stays listed.
+            If imgFID.Delete(grd.ItemInteger(intIDRow, "IMGFCID"), grd.ItemString(grd.Row, "FCDESC"), UserGrp) Then
+                grd.RemoveItem(grd.Row)
+            End If
             imgFID.Dispose()
-            grd.RemoveItem(grd.Row)
         End If
     End Sub
 

@@ -26,6 +26,7 @@ Public Class frmMain
         Me.CloseAllForms()
 
         Me.mnuFileLogOut.Enabled = False
+        Me.mnuAppDD.Enabled = False
         Me.mnuAppDocQ.Enabled = False
         Me.mnuTechnicalOtherPassword.Enabled = False
         Me.mnuTechnicalFilingCodes.Enabled = False
@@ -165,6 +166,7 @@ Public Class frmMain
                 Me.mnuTechnicalOtherPassword.Enabled = True
                 Me.mnuTechnicalFilingCodes.Enabled = True
                 Me.mnuTechnicalSysConfig.Enabled = True
+                Me.mnuAppDD.Enabled = True
                 Me.mnuAppDocQ.Enabled = True
 
             End If

@@ -47,12 +47,12 @@ Friend Class frmSigQueue
 
     ''' <summary>
     ''' Builds the tree: level 0 is the case, level 1 a litigant, level 2 a document. New rows are
-    ''' appended at the end, so grd.Rows.Count - 1 is the row just added. Only an exact lowercase
-    ''' ".pdf" extension is listed here.
+    ''' appended at the end, so grd.Rows.Count - 1 is the row just added. The ".pdf" extension is
+    ''' compared in lowercase, as the drop handler compares it.
     ''' </summary>
     Private Sub AddRow(ByVal prmFilePath As String)
 
-        If IO.Path.GetExtension(prmFilePath) = ".pdf" Then
+        If IO.Path.GetExtension(prmFilePath).ToLower = ".pdf" Then
 
             Dim oDropPdf As New DropPDF(prmFilePath)
             Dim sFileName As String = oDropPdf.FileName
@@ -154,7 +154,7 @@ Friend Class frmSigQueue
 
     ''' <summary>
     ''' The shared lock is taken before the modal form opens and released only after ShowDialog
-    ''' returns, so other users see the document as locked while it is open.
+    ''' returns, or fails, so other users see the document as locked while it is open.
     ''' </summary>
     Private Sub OpenDocument(ByVal prmRow As Integer)
         Dim oForm As frmDocTabs
@@ -172,12 +172,15 @@ Friend Class frmSigQueue
 
                 ' Case identity is read from the root case row of the document, not from the
                 ' document row.
-                oForm = New frmDocTabs(UserID, grd.ItemShort(grd.GetNodeRow(prmRow, NodeTypeEnum.Root), "CASEYEAR"), grd.ItemString(grd.GetNodeRow(prmRow, NodeTypeEnum.Root), "CASETYPE"), grd.ItemInteger(grd.GetNodeRow(prmRow, NodeTypeEnum.Root), "CASESEQ"))
-                oForm.AddDoc(grd.ItemString(lDocRow, "DOCPATH"), grd.ItemString(lDocRow, "DOCNAME"))
-                oForm.ShowDialog()
-
-                LockQ.UnlockSigQ(grd.ItemString(lDocRow, "DOCPATH"), UserID)
-                grd.ItemString(lDocRow, "STATUS") = jmUnlock
+                Try
+                    oForm = New frmDocTabs(UserID, grd.ItemShort(grd.GetNodeRow(prmRow, NodeTypeEnum.Root), "CASEYEAR"), grd.ItemString(grd.GetNodeRow(prmRow, NodeTypeEnum.Root), "CASETYPE"), grd.ItemInteger(grd.GetNodeRow(prmRow, NodeTypeEnum.Root), "CASESEQ"))
+                    oForm.AddDoc(grd.ItemString(lDocRow, "DOCPATH"), grd.ItemString(lDocRow, "DOCNAME"))
+                    oForm.ShowDialog()
+                    oForm.Dispose()
+                Finally
+                    LockQ.UnlockSigQ(grd.ItemString(lDocRow, "DOCPATH"), UserID)
+                    grd.ItemString(lDocRow, "STATUS") = jmUnlock
+                End Try
             Else
                 MessageBox.Show("This document is locked by another user.", "Locked Document", System.Windows.Forms.MessageBoxButtons.OK)
             End If
@@ -305,13 +308,11 @@ Friend Class frmSigQueue
                 Case 0
                     Exit For
                 Case 2
-                    iDocCnt = 1
-                    If iDocCnt > 1 Then
-                        oEDoc = New EFileDocs
-                        oEDoc.OrigLocation = grd.ItemString(lChildRow, "DROPFILES")
-                        oEDoc.Secured = grd.CellCheckedYN(lChildRow, "SECURE")
-                        oDocs.Add(oEDoc)
-                    End If
+                    iDocCnt += 1
+                    oEDoc = New EFileDocs
+                    oEDoc.OrigLocation = grd.ItemString(lChildRow, "DOCPATH")
+                    oEDoc.Secured = grd.CellCheckedYN(lChildRow, "SECURE")
+                    oDocs.Add(oEDoc)
                     lDocRow = lChildRow
             End Select
         Next lChildRow

@@ -62,7 +62,7 @@ Friend Class frmSystemConfig
     End Sub
 
     Private Sub btnOpenDefault_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenDefault.Click
-        txtDefaultPath.Text = FolderFunctions.BrowseForFolder("C\", Me, "PCJIMS Imaging Repository Path")
+        txtDefaultPath.Text = FolderFunctions.BrowseForFolder("C:\", Me, "PCJIMS Imaging Repository Path")
 
         btnSave.Enabled = True
     End Sub

@@ -44,7 +44,7 @@ Public Class ControlsTests
         frm.SessionInfo.Database = db
         frm.SessionInfo.Visible = True
         frm.Login.Visible = False
-        For Each item As ToolStripMenuItem In {frm.mnuFileLogOut, frm.mnuTechnicalOtherPassword, frm.mnuTechnicalFilingCodes, frm.mnuTechnicalSysConfig, frm.mnuAppDocQ}
+        For Each item As ToolStripMenuItem In {frm.mnuFileLogOut, frm.mnuTechnicalOtherPassword, frm.mnuTechnicalFilingCodes, frm.mnuTechnicalSysConfig, frm.mnuAppDD, frm.mnuAppDocQ}
             item.Enabled = True
         Next
         frm.mnuTechnicalOtherServerSetting.Enabled = False
@@ -55,7 +55,7 @@ Public Class ControlsTests
         Assert.True(frm.Login.Visible)
         Assert.False(frm.SessionInfo.Visible)
         Assert.True(frm.mnuTechnicalOtherServerSetting.Enabled)
-        Assert.False(frm.mnuFileLogOut.Enabled Or frm.mnuTechnicalSysConfig.Enabled Or frm.mnuTechnicalFilingCodes.Enabled Or frm.mnuTechnicalOtherPassword.Enabled)
+        Assert.False(frm.mnuFileLogOut.Enabled Or frm.mnuTechnicalSysConfig.Enabled Or frm.mnuTechnicalFilingCodes.Enabled Or frm.mnuTechnicalOtherPassword.Enabled Or frm.mnuAppDD.Enabled)
     End Sub
 
     <Fact>

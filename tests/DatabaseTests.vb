@@ -120,6 +120,7 @@ Public Class DatabaseTests
             Assert.Equal("RSMITH", dr.GetString("SBMASGUSR"))
             Assert.Equal(CInt(EFile.EFileStatus.jmUnderReview), dr.GetInteger("SBMSTS"))
         End Using
+        Assert.False(File.Exists(strLead))
     End Sub
 
     ''' <summary>
@@ -131,6 +132,7 @@ Public Class DatabaseTests
     <InlineData("Motion to Dismiss 2", "CF", "MOTION TO DISMISS", 501)>
     <InlineData("Motion Hearing", "CM", "MOTION", 500)>
     <InlineData("Subpoena", "CF", "", 0)>
+    <InlineData("Evaluation - Psychological", "CM", "", 0)>
     Public Sub LookUpFilingType_FindsTheCodeByTheTitlesWords(ByVal prmTitle As String, ByVal prmCaseType As String, ByVal prmDesc As String, ByVal prmCode As Integer)
         CourtDatabase.SignIn()
         Using objSubmit As New Submission
@@ -268,7 +270,7 @@ Public Class DatabaseTests
         Using frm As New frmEditFormIDs With {.IMGFCID = 2, .FilingCode = "MOTION"}
             frm.Show()
             frm.txtDocName.Text = "Test Motion"
-            For Each strTaken As String In {"CR-101", "CR-102.5"}
+            For Each strTaken As String In {"CR-101", "CR-102.5", "CR-101.3"}
                 frm.txtFormID.Text = strTaken
                 Using TestSupport.AnswerDialogs("OK")
                     frm.btnSave.PerformClick()

@@ -120,14 +120,19 @@ Public Class GridTests
             End Using
             Assert.Contains(TestSupport.SeenDialogs, Function(t) t.Contains("File is in use."))
 
-            ' The licence check refuses the send: the row is marked failed and stays; blank rows go.
+            ' The licence check refuses the send: the row is marked failed and stays; the blank rows
+            ' are laid out again below it.
             Using TestSupport.AnswerDialogs("OK")
                 Handle(frm, "btnSendInboxIndividual_Click")
             End Using
             Assert.Equal("FAILED -" & strPdf, frm.grd.ItemString(1, "DROPFILES"))
             Assert.True(frm.grd.CellCheckedBoolean(1, "FAIL"))
-            Assert.Equal(2, frm.grd.Rows.Count)
+            Assert.Equal(21, frm.grd.Rows.Count)
             Assert.False(frm.btnSendInboxIndividual.Enabled)
+
+            ' Later drops follow the failed row, and more files than blank rows add rows.
+            DropOn(frm, frm.grd, "GridDragDrop", Enumerable.Repeat(strPdf, 21).ToArray)
+            Assert.Equal({strPdf, strPdf, ""}, {frm.grd.ItemString(2, 0), frm.grd.ItemString(22, 0), frm.grd.ItemString(23, 0)})
         End Using
     End Sub
 
@@ -168,6 +173,13 @@ Public Class GridTests
             Assert.Single(TestSupport.SeenDialogs, Function(t) t.Contains("No licence"))
             Assert.Equal("FAILED -" & strFiles(2), grd.ItemString(1, "DROPFILES"))
             Assert.True(grd.CellCheckedBoolean(1, "FAIL"))
+
+            ' After deleting an additional document, drops fill the rows from there on and more
+            ' files than placeholders add rows.
+            grd.Row = 2
+            Handle(frm, "mnuPopUpDelete_Click")
+            DropOn(frm, grd, "GridMultiDragDrop", Enumerable.Repeat(strFiles(0), 9).ToArray)
+            Assert.Equal({strFiles(0), strFiles(0), "Additional Document"}, {grd.ItemString(2, 0), grd.ItemString(10, 0), grd.ItemString(11, 0)})
         End Using
     End Sub
 
@@ -237,6 +249,11 @@ Public Class GridTests
                 ado.Connect("Select FORMID from GALIMG.IMGFORMIDS where GRPID = ? and IMGFCID = ?", "PROSECUTOR", grd.ItemInteger(intCode, "IMGFCID"))
                 Assert.False(ado.HasRows)
             End Using
+
+            ' The clerk's form ID is listed for the office, which can't delete it: it stays listed.
+            grd.Row = grd.FindRow("CR-101", "FCDESC", False, False, False)
+            Handle(frm, "mnuPopUpDelete_Click")
+            Assert.True(grd.FindRow("CR-101", "FCDESC", False, False, False) > 0)
         End Using
     End Sub
 
@@ -251,12 +268,13 @@ Public Class GridTests
                          {grd.ItemString(1, "CASENUM"), grd.ItemString(2, "CASENUM"), grd.ItemString(3, "DOCNAME"), grd.ItemString(3, "FORMID")})
             Assert.Equal({0, 1, 2}, {grd.Rows(1).Node.Level, grd.Rows(2).Node.Level, grd.Rows(3).Node.Level})
 
-            ' A second document of the same case goes under it; a non-PDF is refused.
+            ' A second document of the same case goes under it, whatever the extension's case; a
+            ' non-PDF is refused.
             Using TestSupport.AnswerDialogs("OK")
-                DropOn(frm, grd, "GridDragDrop", Sample("Order.pdf", "Case No. 2023-CF-123"), PdfFiles.NewPath("x.txt"))
+                DropOn(frm, grd, "GridDragDrop", Sample("Order.PDF", "Case No. 2023-CF-123"), PdfFiles.NewPath("x.txt"))
             End Using
             Assert.Contains(TestSupport.SeenDialogs, Function(t) t.Contains("A file must be a PDF."))
-            Assert.True(File.Exists(strDrop & "Order.pdf"))
+            Assert.True(File.Exists(strDrop & "Order.PDF"))
             Assert.Equal({"Order", 5}, {grd.ItemString(4, "DOCNAME"), grd.Rows.Count})
 
             MenuOpenedAt(grd, 1)

@@ -97,6 +97,10 @@ Public Class PdfTests
     <InlineData("2099-D-000123", 0, "", 0)>
     <InlineData("2019-ZZ-000123", 0, "", 0)>
     <InlineData("2019D1234567", 0, "", 0)>
+    <InlineData("Case No. 19 D 123", 2019, "D", 123)>
+    <InlineData("2019-CF", 0, Nothing, 0)>
+    <InlineData("05-D-123", 2005, "D", 123)>
+    <InlineData("05D000123", 2005, "D", 123)>
     Public Sub ParseCaseNumber_FollowsItsRules(ByVal prmCaseNum As String, ByVal prmYear As Short, ByVal prmType As String, ByVal prmSeq As Integer)
         Using objPDF As New DropPDF(PdfFiles.TextPdf("blank.pdf", {}))
             GetType(DropPDF).GetMethod("ParseCaseNumber", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objPDF, {prmCaseNum})
@@ -122,6 +126,17 @@ Public Class PdfTests
             Assert.False(DropFile.DroppedFile(strBlank, True, strReason, False, False))
             Assert.Equal(jmNoTextMsg, strReason)
             Assert.True(File.Exists(strBlank))
+
+            ' A page of blank lines holds no text, and a damaged file is refused after its reason.
+            Dim strDamaged As String = PdfFiles.NewPath("damaged.pdf")
+            File.WriteAllText(strDamaged, "not a pdf")
+            For Each strFile As String In {PdfFiles.TextPdf("spaces.pdf", {"   ", "   "}), strDamaged}
+                strReason = ""
+                Using TestSupport.AnswerDialogs("OK")
+                    Assert.False(DropFile.DroppedFile(strFile, True, strReason, False, False))
+                End Using
+                Assert.Equal(jmNoTextMsg, strReason)
+            Next
         Finally
             RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", strSaved)
         End Try

@@ -15,6 +15,14 @@ Namespace Connection
         Private rows As New List(Of Object())
         Private columns As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
         Private position As Integer = -1
+        Private affected As Integer
+
+        ''' <summary>The rows the last Insert, Update or Delete changed.</summary>
+        Public ReadOnly Property RecordsAffected As Integer
+            Get
+                Return affected
+            End Get
+        End Property
 
         ''' <summary>
         ''' The one place where DB2-for-i SQL the program writes is turned into PostgreSQL:
@@ -41,6 +49,7 @@ Namespace Connection
                 Next
                 Try
                     Using rdr As OdbcDataReader = cmd.ExecuteReader()
+                        affected = rdr.RecordsAffected
                         For i As Integer = 0 To rdr.FieldCount - 1
                             If Not columns.ContainsKey(rdr.GetName(i)) Then columns.Add(rdr.GetName(i), i)
                         Next
