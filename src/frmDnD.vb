@@ -352,13 +352,13 @@ Public Class frmDnD
                     ' cursor. The hit test only decides whether the drop is taken.
                     LastDropRow += 1
 
-                    grd.ItemString(LastDropRow, 0) = objItem.ToString
-                    grd.ProtectCell(LastDropRow, 0)
-
-                    ' Once the last row is filled, each file also adds a blank row.
-                    If LastDropRow >= grd.Rows.Count - 1 Then
+                    ' Once every row is filled, each file adds a row for itself.
+                    If LastDropRow >= grd.Rows.Count Then
                         grd.AddItem("")
                     End If
+
+                    grd.ItemString(LastDropRow, 0) = objItem.ToString
+                    grd.ProtectCell(LastDropRow, 0)
                 Next
 
                 e.Data.SetData("")

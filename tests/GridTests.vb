@@ -132,7 +132,8 @@ Public Class GridTests
 
             ' Later drops follow the failed row, and more files than blank rows add rows.
             DropOn(frm, frm.grd, "GridDragDrop", Enumerable.Repeat(strPdf, 21).ToArray)
-            Assert.Equal({strPdf, strPdf, ""}, {frm.grd.ItemString(2, 0), frm.grd.ItemString(22, 0), frm.grd.ItemString(23, 0)})
+            Assert.Equal({strPdf, strPdf}, {frm.grd.ItemString(2, 0), frm.grd.ItemString(22, 0)})
+            Assert.Equal(23, frm.grd.Rows.Count)
         End Using
     End Sub
 
