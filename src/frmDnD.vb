@@ -45,7 +45,7 @@ Public Class frmDnD
     End Sub
 
     ''' <summary>
-    ''' Pads the individual grid back out after a delete. The loop runs from the current count to 20
+    ''' Pads the individual grid back out after a delete or a send. The loop runs from the current count to 20
     ''' inclusive, so with 18 rows it adds three.
     ''' </summary>
     Private Sub ResetSingleGrid()
