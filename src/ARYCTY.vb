@@ -7,8 +7,7 @@ Friend Class ARYCTY
         If prmNCICCode.Length > 1 Then
             Dim dr As DataReader = New DataReader()
             dr.Connect("Select CTYNAM From GALCRT.ARYCTY Where CTYNCI = ?", prmNCICCode)
-            dr.Read()
-            returnValue = dr.Item("CTYNAM").ToString
+            If dr.Read() Then returnValue = dr.Item("CTYNAM").ToString
             dr.Close()
             dr.Dispose()
         End If

@@ -296,4 +296,11 @@ Public Class DatabaseTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ARYCTY_GetNCICDescFromCode_GivesBlankForACodeWithNoCounty()
+        CourtDatabase.SignIn()
+        Assert.Equal("Cook", New ARYCTY().GetNCICDescFromCode("016"))
+        Assert.Equal("", New ARYCTY().GetNCICDescFromCode("099"))
+    End Sub
+
 End Class
