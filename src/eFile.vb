@@ -383,8 +383,8 @@ Friend Class EFile
     End Function
 
     ''' <summary>
-    ''' Inserts the queue row and returns its key. A prmNewKey of 0 draws a fresh key. Callers treat
-    ''' a result above 0 as success.
+    ''' Inserts the queue row and returns its key. A prmNewKey of 0 draws a fresh key. A failed
+    ''' insert returns 0. Callers treat a result above 0 as success.
     ''' </summary>
     Private Function WriteToGALQUE(ByVal prmStatus As EFileStatus, Optional ByVal prmNewKey As Integer = 0, Optional ByVal prmAssignment As String = "") As Integer
 
@@ -421,6 +421,7 @@ Friend Class EFile
             0, "", "", prmAssignment, 0, 0, 0, 0, 0, "N", 0, propUserID, GetDateAsInteger(Date.Today, "yyyyMMdd"), GetFilingTime())
 
         Catch ex As Exception
+            WriteToGALQUE = 0
         End Try
 
     End Function

@@ -303,4 +303,19 @@ Public Class DatabaseTests
         Assert.Equal("", New ARYCTY().GetNCICDescFromCode("099"))
     End Sub
 
+    ''' <summary>A queue row whose insert fails (its key is taken) gives 0, not the key.</summary>
+    <Fact>
+    Public Sub WriteToGALQUE_GivesZeroWhenTheInsertFails()
+        CourtDatabase.SignIn()
+        Using objEFile As New EFile With {.SubmitCaseType = "CF", .SubmitCaseLitigantType = "DF", .UserID = "clerk", .OriginalSubmitTime = "0"}
+            Dim intKey As Integer = CInt(CallPrivate(objEFile, "WriteToGALQUE", EFile.EFileStatus.jmNew, 0, ""))
+            Try
+                Assert.True(intKey > 0)
+                Assert.Equal(0, CInt(CallPrivate(objEFile, "WriteToGALQUE", EFile.EFileStatus.jmNew, intKey, "")))
+            Finally
+                Scalar("Delete From GALQUE.SUBMIT Where SBMKEY = ?", intKey)
+            End Try
+        End Using
+    End Sub
+
 End Class
