@@ -281,7 +281,8 @@ Friend Class EFile
                 Try
 
                     ' IfNull makes an empty counter start at key 1. FOR UPDATE holds the row lock
-                    ' so two clients cannot read the same value before the update.
+                    ' until the Commit, so two clients cannot read the same value before the update.
+                    prmAdo.Connect("Begin")
                     prmAdo.Connect("Select IfNull(KEYNUM,0) As MAXKEYNUM From GALQUE.SUBMITKEY For Update Of KEYNUM")
                     If prmAdo.Read Then
                         intKey = prmAdo.GetInteger("MAXKEYNUM") + 1
@@ -294,6 +295,8 @@ Friend Class EFile
 
                 Catch ex As RecordLockException
                     intTries += 1
+                Finally
+                    prmAdo.Connect("Commit")
                 End Try
 
             Loop Until intTries > 50

@@ -9,18 +9,24 @@ Friend Class GENSEQ
 
     ''' <summary>
     ''' Increments the named counter, then reads it back, so the first call after 41 returns 42.
-    ''' When no row matches, nothing is updated and the result is 0.
+    ''' Both run in one transaction: the updated row stays locked until it is read, so another
+    ''' client cannot get the same number. When no row matches, nothing is updated and the result is 0.
     ''' </summary>
     Public Function GetNextSequence(ByVal prmSequenceDesc As String) As Integer
 
-        adoGENSEQ.Connect("Update GALGEN.GENSEQ set SEQNUM = SEQNUM + 1 " &
-        "Where SEQDSC = ?", prmSequenceDesc)
-        adoGENSEQ.Connect("SELECT SEQNUM From GALGEN.GENSEQ Where SEQDSC = ?", prmSequenceDesc)
+        adoGENSEQ.Connect("Begin")
+        Try
+            adoGENSEQ.Connect("Update GALGEN.GENSEQ set SEQNUM = SEQNUM + 1 " &
+            "Where SEQDSC = ?", prmSequenceDesc)
+            adoGENSEQ.Connect("SELECT SEQNUM From GALGEN.GENSEQ Where SEQDSC = ?", prmSequenceDesc)
 
-        If adoGENSEQ.HasRows Then
-            adoGENSEQ.Read()
-            GetNextSequence = adoGENSEQ.GetInteger("SEQNUM")
-        End If
+            If adoGENSEQ.HasRows Then
+                adoGENSEQ.Read()
+                GetNextSequence = adoGENSEQ.GetInteger("SEQNUM")
+            End If
+        Finally
+            adoGENSEQ.Connect("Commit")
+        End Try
 
     End Function
 

@@ -318,4 +318,31 @@ Public Class DatabaseTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Another client that takes a counter between this client's read and its write (its table
+    ''' lock queued while a third session holds the row) gets the next number, not the same.
+    ''' </summary>
+    <Theory>
+    <InlineData("GALGEN.GENSEQ", "SEQNUM", " Where SEQDSC = 'EDOCID'")>
+    <InlineData("GALQUE.SUBMITKEY", "KEYNUM", "")>
+    Public Sub Counters_GiveTwoClientsDifferentNumbers(ByVal prmTable As String, ByVal prmColumn As String, ByVal prmWhere As String)
+        CourtDatabase.SignIn()
+        Dim cs As String = Database.ConnectionString(CourtDatabase.SampleUser, CourtDatabase.SamplePassword)
+        Using holder As New OdbcConnection(cs), other As New OdbcConnection(cs)
+            holder.Open() : other.Open()
+            Dim txHolder As OdbcTransaction = holder.BeginTransaction(), txOther As OdbcTransaction = other.BeginTransaction()
+            Dim run = Function(tx As OdbcTransaction, sql As String) New OdbcCommand(sql, tx.Connection, tx).ExecuteScalar()
+            run(txHolder, "Select " & prmColumn & " From " & prmTable & prmWhere & " For Update")
+            Dim intMine As Integer
+            Dim thrMine As New Threading.Thread(Sub() intMine = If(prmWhere = "", CInt(CallPrivate(New EFile, "GetNextSubmitKey")), New GENSEQ().GetNextSequence("EDOCID")))
+            thrMine.Start() : Threading.Thread.Sleep(400)
+            Dim thrLock As New Threading.Thread(Sub() run(txOther, "Lock Table " & prmTable & " In Access Exclusive Mode"))
+            thrLock.Start() : Threading.Thread.Sleep(400)
+            txHolder.Rollback() : thrLock.Join()
+            Dim intOther As Integer = CInt(run(txOther, "Update " & prmTable & " Set " & prmColumn & " = " & prmColumn & " + 1" & prmWhere & " Returning " & prmColumn))
+            txOther.Commit() : thrMine.Join()
+            Assert.NotEqual(intOther, intMine)
+        End Using
+    End Sub
+
 End Class
