@@ -140,14 +140,14 @@ Friend Class ImageStorage
     Private Function GetStoragePath(ByVal prmDocId As Integer, ByVal CreatePath As Boolean) As String
         Dim strStoragePath As String = String.Empty
         Dim strRegGalPath As String = DropBoxSubs.GetRepositoryPath
-        For i As Integer = strRegGalPath.Length To 0 Step -1
-            If strRegGalPath.Substring(i) <> "\" Then Exit For
-            strRegGalPath.TrimEnd(CType("\", Char))
+        For i As Integer = strRegGalPath.Length - 1 To 0 Step -1
+            If strRegGalPath.Substring(i) <> "\" AndAlso strRegGalPath.Substring(i) <> "/" Then Exit For
+            strRegGalPath = strRegGalPath.Substring(0, i)
         Next
         Dim strDocumentID As String = String.Format("{0:D12}", prmDocId)
         Dim strDirectory = Left(strDocumentID, 4) & "\" & Mid(strDocumentID, 5, 4) & "\" & Right(strDocumentID, 4)
         If Not CreatePath Then
-            If My.Computer.FileSystem.DirectoryExists(strRegGalPath & strDirectory) = False Then
+            If My.Computer.FileSystem.DirectoryExists(System.IO.Path.Combine(strRegGalPath, strDirectory)) = False Then
                 strDirectory = Left(strDocumentID, 3) & "\" & Mid(strDocumentID, 4, 3) & "\" & Mid(strDocumentID, 7, 3) & "\" & Right(strDocumentID, 3)
             End If
         End If
@@ -226,14 +226,14 @@ Friend Class ImageStorage
                     'Not a fatal error
                 End Try
                 If prmEncryptedFile Then
-                    EncryptDecryptFile(prmFilePath, strTempFileName, 2)  'decrypt into tempdoc
+                    If Not EncryptDecryptFile(prmFilePath, strTempFileName, 2) Then File.Delete(strTempFileName) : strTempFileName = String.Empty 'decrypt into tempdoc; on failure no path
                 Else
                     File.Copy(prmFilePath, strTempFileName, True)
                 End If
             End If
         Else
             If prmEncryptedFile Then
-                EncryptDecryptFile(prmFilePath, strTempFileName, 2)  'decrypt into tempdoc
+                If Not EncryptDecryptFile(prmFilePath, strTempFileName, 2) Then File.Delete(strTempFileName) : strTempFileName = String.Empty 'decrypt into tempdoc; on failure no path
             Else
                 File.Copy(prmFilePath, strTempFileName, True)
             End If
@@ -243,14 +243,14 @@ Friend Class ImageStorage
 
     Public Function DecryptDoc(ByVal prmOrigFilePath As String, ByVal prmNewFilePath As String) As String
         If File.Exists(prmNewFilePath) = False Then
-            EncryptDecryptFile(prmOrigFilePath, prmNewFilePath, 2)      'decrypt into tempdoc
+            If Not EncryptDecryptFile(prmOrigFilePath, prmNewFilePath, 2) Then File.Delete(prmNewFilePath) : prmNewFilePath = String.Empty 'decrypt into tempdoc; on failure no path
         End If
         DecryptDoc = prmNewFilePath
     End Function
 
-    Public Sub EncryptDoc(ByVal prmInFilePath As String, ByVal prmOutFilePath As String)
-        EncryptDecryptFile(prmInFilePath, prmOutFilePath, CryptoAction.jmEncrypt)
-    End Sub
+    Public Function EncryptDoc(ByVal prmInFilePath As String, ByVal prmOutFilePath As String) As Boolean
+        Return EncryptDecryptFile(prmInFilePath, prmOutFilePath, CryptoAction.jmEncrypt)
+    End Function
 
     Public Function GetDocumentPath(ByVal prmDocId As Integer, ByVal prmCaseYear As Short, ByVal prmCaseType As String, ByVal prmCaseSequence As Integer, ByVal CreateDirectory As Boolean, ByVal prmGroupID As String) As String
         Dim strStoragePath As String = GetStoragePath(prmDocId, CreateDirectory)
@@ -301,8 +301,8 @@ Friend Class ImageStorage
 
     Public Function EncryptSignature(ByVal prmSignatureFile As String) As Byte()
         Dim strEncryptFileName As String = propTempLocation & FreeFile() & ".gal"
-        EncryptDoc(prmSignatureFile, strEncryptFileName)
-        Dim SignatureImg As Byte() = IO.File.ReadAllBytes(strEncryptFileName)
+        Dim SignatureImg As Byte() = Nothing
+        If EncryptDoc(prmSignatureFile, strEncryptFileName) Then SignatureImg = IO.File.ReadAllBytes(strEncryptFileName)
         Try
             File.Delete(strEncryptFileName)
         Catch ex As Exception
@@ -321,8 +321,10 @@ Friend Class ImageStorage
             Dim TempFileName As String = FolderFunctions.GetTempFolder(True) & "JITemp" & FreeFile() & ".gal"
             File.WriteAllBytes(TempFileName, encodedBytes)
             Dim strDecryptedFileName As String = DecryptDoc(TempFileName, True)
-            Dim imageBytes As Byte() = IO.File.ReadAllBytes(strDecryptedFileName)
-            GetSignature = New System.IO.MemoryStream(imageBytes)
+            If strDecryptedFileName <> "" Then
+                Dim imageBytes As Byte() = IO.File.ReadAllBytes(strDecryptedFileName)
+                GetSignature = New System.IO.MemoryStream(imageBytes)
+            End If
             Try
                 File.Delete(TempFileName)
             Catch ex As Exception

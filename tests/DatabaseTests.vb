@@ -345,4 +345,32 @@ Public Class DatabaseTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A file that is not encrypted does not decrypt: both DecryptDocs give no path and leave no
+    ''' file. A repository path set with or without a trailing separator finds the 4-digit folders.
+    ''' </summary>
+    <Fact>
+    Public Sub ImageStorage_GivesNoPathForAFailedDecrypt_AndFindsTheFourDigitFolders()
+        Dim strDir As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(IO.Path.Combine(strDir, "T"))
+        Directory.CreateDirectory(IO.Path.Combine(strDir, "0000", "0000", "0012"))
+        File.WriteAllText(IO.Path.Combine(strDir, "plain.gal"), "not encrypted")
+        Dim strSaved As String = RegistryFunctions.GetSetting(jmAppName, "Config", "REPOSITORYPATH", "")
+        Using objStorage As New ImageStorage With {.TempLocation = IO.Path.Combine(strDir, "T") & IO.Path.DirectorySeparatorChar}
+            Using TestSupport.AnswerDialogs("OK")
+                Assert.Equal("", objStorage.DecryptDoc(IO.Path.Combine(strDir, "plain.gal"), True))
+                Assert.Equal("", objStorage.DecryptDoc(IO.Path.Combine(strDir, "plain.gal"), IO.Path.Combine(strDir, "T", "back.pdf")))
+            End Using
+            Assert.Empty(Directory.GetFiles(IO.Path.Combine(strDir, "T")))
+            Try
+                For Each strRepo As String In {strDir, strDir & IO.Path.DirectorySeparatorChar}
+                    RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", strRepo)
+                    Assert.EndsWith("0000\0000\0012\12.gal", objStorage.GetDocumentPath(12, False).Replace("/", "\"))
+                Next
+            Finally
+                RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", strSaved)
+            End Try
+        End Using
+    End Sub
+
 End Class
