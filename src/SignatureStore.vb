@@ -99,22 +99,22 @@ Friend Class SignatureStore
         returnValue = GetTempFolder(True) & "G" & IO.Path.GetFileName(prmFilePath)
         If IO.File.Exists(returnValue) = False Then
             If prmEncryptedFile = True Then
-                EncryptDecryptFile(prmFilePath, returnValue, CryptoAction.jmDecrypt)
+                If Not EncryptDecryptFile(prmFilePath, returnValue, CryptoAction.jmDecrypt) Then IO.File.Delete(returnValue) : returnValue = String.Empty
             Else
                 IO.File.Copy(prmFilePath, returnValue, True)
             End If
         End If
         Return returnValue
     End Function
-    Private Sub EncryptDoc(prmInFilePath As String, prmOutFilePath As String)
-        EncryptDecryptFile(prmInFilePath, prmOutFilePath, CryptoAction.jmEncrypt)
-    End Sub
+    Private Function EncryptDoc(prmInFilePath As String, prmOutFilePath As String) As Boolean
+        Return EncryptDecryptFile(prmInFilePath, prmOutFilePath, CryptoAction.jmEncrypt)
+    End Function
 
     Public Function EncryptSignature(prmSignatureFile As String) As Byte()
 
         Dim TempFile As String = GetTempFolder(False) & FreeFile() & ".tmp"
-        EncryptDoc(prmSignatureFile, TempFile)
-        Dim retVal() As Byte = IO.File.ReadAllBytes(TempFile)
+        Dim retVal() As Byte = Nothing
+        If EncryptDoc(prmSignatureFile, TempFile) Then retVal = IO.File.ReadAllBytes(TempFile)
         Try
             IO.File.Delete(TempFile)
         Catch ex As Exception
@@ -135,8 +135,10 @@ Friend Class SignatureStore
             Dim jArray2() As Byte
             IO.File.WriteAllBytes(TempFile, jArray)
             Dim DecryptedFile As String = DecryptDoc(TempFile, True)
-            jArray2 = IO.File.ReadAllBytes(DecryptedFile)
-            jmStream = New IO.MemoryStream(jArray2)
+            If DecryptedFile <> "" Then
+                jArray2 = IO.File.ReadAllBytes(DecryptedFile)
+                jmStream = New IO.MemoryStream(jArray2)
+            End If
             Try
                 IO.File.Delete(TempFile)
             Catch ex As Exception
