@@ -348,8 +348,8 @@ Friend Class ImageStorage
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
-                Array.Clear(KeyWord, 0, KeyWord.GetUpperBound(0))
-                Array.Clear(IVWord, 0, IVWord.GetUpperBound(0))
+                Array.Clear(KeyWord, 0, KeyWord.Length)
+                Array.Clear(IVWord, 0, IVWord.Length)
                 KeyWord = Nothing
                 IVWord = Nothing
             End If
