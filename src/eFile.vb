@@ -265,7 +265,8 @@ Friend Class EFile
 
     ''' <summary>
     ''' Hands out the next SBMKEY from the single-row GALQUE.SUBMITKEY counter. A locked row is
-    ''' retried up to 50 more times; if every try is locked out, the result stays 0.
+    ''' retried up to 50 more times; if every try is locked out, or the table has no row, the result
+    ''' stays 0.
     ''' </summary>
     Private Function GetNextSubmitKey() As Integer
 
@@ -280,7 +281,7 @@ Friend Class EFile
 
                 Try
 
-                    ' IfNull makes an empty counter start at key 1. FOR UPDATE holds the row lock
+                    ' IfNull makes a NULL counter start at key 1. FOR UPDATE holds the row lock
                     ' until the Commit, so two clients cannot read the same value before the update.
                     prmAdo.Connect("Begin")
                     prmAdo.Connect("Select IfNull(KEYNUM,0) As MAXKEYNUM From GALQUE.SUBMITKEY For Update Of KEYNUM")
@@ -290,6 +291,8 @@ Friend Class EFile
                         ' RRN = 1 assumes the counter table holds exactly one row.
                         prmAdo.Connect("Update GALQUE.SUBMITKEY Set KEYNUM=? Where RRN(GALQUE.SUBMITKEY)=1", intKey)
                         ' Any value over 50 ends the loop, so this doubles as the success exit.
+                        intTries = 51
+                    Else
                         intTries = 51
                     End If
 
