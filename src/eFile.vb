@@ -265,7 +265,8 @@ Friend Class EFile
 
     ''' <summary>
     ''' Hands out the next SBMKEY from the single-row GALQUE.SUBMITKEY counter. A locked row is
-    ''' retried up to 50 more times; if every try is locked out, the result stays 0.
+    ''' retried up to 50 more times; if every try is locked out, or the table has no row, the result
+    ''' stays 0.
     ''' </summary>
     Private Function GetNextSubmitKey() As Integer
 
@@ -280,8 +281,9 @@ Friend Class EFile
 
                 Try
 
-                    ' IfNull makes an empty counter start at key 1. FOR UPDATE holds the row lock
-                    ' so two clients cannot read the same value before the update.
+                    ' IfNull makes a NULL counter start at key 1. FOR UPDATE holds the row lock
+                    ' until the Commit, so two clients cannot read the same value before the update.
+                    prmAdo.Connect("Begin")
                     prmAdo.Connect("Select IfNull(KEYNUM,0) As MAXKEYNUM From GALQUE.SUBMITKEY For Update Of KEYNUM")
                     If prmAdo.Read Then
                         intKey = prmAdo.GetInteger("MAXKEYNUM") + 1
@@ -290,10 +292,14 @@ Friend Class EFile
                         prmAdo.Connect("Update GALQUE.SUBMITKEY Set KEYNUM=? Where RRN(GALQUE.SUBMITKEY)=1", intKey)
                         ' Any value over 50 ends the loop, so this doubles as the success exit.
                         intTries = 51
+                    Else
+                        intTries = 51
                     End If
 
                 Catch ex As RecordLockException
                     intTries += 1
+                Finally
+                    prmAdo.Connect("Commit")
                 End Try
 
             Loop Until intTries > 50
@@ -383,8 +389,8 @@ Friend Class EFile
     End Function
 
     ''' <summary>
-    ''' Inserts the queue row and returns its key. A prmNewKey of 0 draws a fresh key. Callers treat
-    ''' a result above 0 as success.
+    ''' Inserts the queue row and returns its key. A prmNewKey of 0 draws a fresh key. A failed
+    ''' insert returns 0. Callers treat a result above 0 as success.
     ''' </summary>
     Private Function WriteToGALQUE(ByVal prmStatus As EFileStatus, Optional ByVal prmNewKey As Integer = 0, Optional ByVal prmAssignment As String = "") As Integer
 
@@ -421,6 +427,7 @@ Friend Class EFile
             0, "", "", prmAssignment, 0, 0, 0, 0, 0, "N", 0, propUserID, GetDateAsInteger(Date.Today, "yyyyMMdd"), GetFilingTime())
 
         Catch ex As Exception
+            WriteToGALQUE = 0
         End Try
 
     End Function

@@ -298,4 +298,81 @@ Public Class DatabaseTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ARYCTY_GetNCICDescFromCode_GivesBlankForACodeWithNoCounty()
+        CourtDatabase.SignIn()
+        Assert.Equal("Cook", New ARYCTY().GetNCICDescFromCode("016"))
+        Assert.Equal("", New ARYCTY().GetNCICDescFromCode("099"))
+    End Sub
+
+    ''' <summary>A queue row whose insert fails (its key is taken) gives 0, not the key.</summary>
+    <Fact>
+    Public Sub WriteToGALQUE_GivesZeroWhenTheInsertFails()
+        CourtDatabase.SignIn()
+        Using objEFile As New EFile With {.SubmitCaseType = "CF", .SubmitCaseLitigantType = "DF", .UserID = "clerk", .OriginalSubmitTime = "0"}
+            Dim intKey As Integer = CInt(CallPrivate(objEFile, "WriteToGALQUE", EFile.EFileStatus.jmNew, 0, ""))
+            Try
+                Assert.True(intKey > 0)
+                Assert.Equal(0, CInt(CallPrivate(objEFile, "WriteToGALQUE", EFile.EFileStatus.jmNew, intKey, "")))
+            Finally
+                Scalar("Delete From GALQUE.SUBMIT Where SBMKEY = ?", intKey)
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Another client that takes a counter between this client's read and its write (its table
+    ''' lock queued while a third session holds the row) gets the next number, not the same.
+    ''' </summary>
+    <Theory>
+    <InlineData("GALGEN.GENSEQ", "SEQNUM", " Where SEQDSC = 'EDOCID'")>
+    <InlineData("GALQUE.SUBMITKEY", "KEYNUM", "")>
+    Public Sub Counters_GiveTwoClientsDifferentNumbers(ByVal prmTable As String, ByVal prmColumn As String, ByVal prmWhere As String)
+        CourtDatabase.SignIn()
+        Dim cs As String = Database.ConnectionString(CourtDatabase.SampleUser, CourtDatabase.SamplePassword)
+        Using holder As New OdbcConnection(cs), other As New OdbcConnection(cs)
+            holder.Open() : other.Open()
+            Dim txHolder As OdbcTransaction = holder.BeginTransaction(), txOther As OdbcTransaction = other.BeginTransaction()
+            Dim run = Function(tx As OdbcTransaction, sql As String) New OdbcCommand(sql, tx.Connection, tx).ExecuteScalar()
+            run(txHolder, "Select " & prmColumn & " From " & prmTable & prmWhere & " For Update")
+            Dim intMine As Integer
+            Dim thrMine As New Threading.Thread(Sub() intMine = If(prmWhere = "", CInt(CallPrivate(New EFile, "GetNextSubmitKey")), New GENSEQ().GetNextSequence("EDOCID")))
+            thrMine.Start() : Threading.Thread.Sleep(400)
+            Dim thrLock As New Threading.Thread(Sub() run(txOther, "Lock Table " & prmTable & " In Access Exclusive Mode"))
+            thrLock.Start() : Threading.Thread.Sleep(400)
+            txHolder.Rollback() : thrLock.Join()
+            Dim intOther As Integer = CInt(run(txOther, "Update " & prmTable & " Set " & prmColumn & " = " & prmColumn & " + 1" & prmWhere & " Returning " & prmColumn))
+            txOther.Commit() : thrMine.Join()
+            Assert.NotEqual(intOther, intMine)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A file that is not encrypted does not decrypt: both DecryptDocs give no path and leave no
+    ''' file. A repository path set with or without a trailing separator finds the 4-digit folders.
+    ''' </summary>
+    <Fact>
+    Public Sub ImageStorage_GivesNoPathForAFailedDecrypt_AndFindsTheFourDigitFolders()
+        Dim strDir As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(IO.Path.Combine(strDir, "T"))
+        Directory.CreateDirectory(IO.Path.Combine(strDir, "0000", "0000", "0012"))
+        File.WriteAllText(IO.Path.Combine(strDir, "plain.gal"), "not encrypted")
+        Dim strSaved As String = RegistryFunctions.GetSetting(jmAppName, "Config", "REPOSITORYPATH", "")
+        Using objStorage As New ImageStorage With {.TempLocation = IO.Path.Combine(strDir, "T") & IO.Path.DirectorySeparatorChar}
+            Using TestSupport.AnswerDialogs("OK")
+                Assert.Equal("", objStorage.DecryptDoc(IO.Path.Combine(strDir, "plain.gal"), True))
+                Assert.Equal("", objStorage.DecryptDoc(IO.Path.Combine(strDir, "plain.gal"), IO.Path.Combine(strDir, "T", "back.pdf")))
+            End Using
+            Assert.Empty(Directory.GetFiles(IO.Path.Combine(strDir, "T")))
+            Try
+                For Each strRepo As String In {strDir, strDir & IO.Path.DirectorySeparatorChar}
+                    RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", strRepo)
+                    Assert.EndsWith("0000\0000\0012\12.gal", objStorage.GetDocumentPath(12, False).Replace("/", "\"))
+                Next
+            Finally
+                RegistryFunctions.SaveSetting(jmAppName, "Config", "REPOSITORYPATH", strSaved)
+            End Try
+        End Using
+    End Sub
+
 End Class
