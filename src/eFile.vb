@@ -290,11 +290,10 @@ Friend Class EFile
                         GetNextSubmitKey = intKey
                         ' RRN = 1 assumes the counter table holds exactly one row.
                         prmAdo.Connect("Update GALQUE.SUBMITKEY Set KEYNUM=? Where RRN(GALQUE.SUBMITKEY)=1", intKey)
-                        ' Any value over 50 ends the loop, so this doubles as the success exit.
-                        intTries = 51
-                    Else
-                        intTries = 51
                     End If
+                    ' Any value over 50 ends the loop, so this is the exit once the counter was read,
+                    ' or found to have no row.
+                    intTries = 51
 
                 Catch ex As RecordLockException
                     intTries += 1
