@@ -312,7 +312,7 @@ Friend Class DropPDF
             End If
         ElseIf prmCaseNum.IndexOf(" ") > 0 Then
             aryCaseNum = prmCaseNum.Split(New Char() {" "c})
-            'This farm_ needs to address a case no that is spaced like so .... 01 D 888888
+            'This code needs to address a case no that is spaced like so .... 01 D 888888
             If aryCaseNum.Length = 3 Then
                 For i = 0 To aryCaseNum.GetUpperBound(0)
                     aryCaseNum(i) = aryCaseNum(i).Trim
@@ -418,7 +418,7 @@ Friend Class DropPDF
             If IsApprovedPos >= 8 Then
                 SubStateTitle = propDocTitle.Substring(IsApprovedPos, propDocTitle.Length - IsApprovedPos)
             Else
-                'This farm_ specifically checks for the title "ILLINOIS STATEWIDE FORMS as outlined in the Official Forms 
+                'This code specifically checks for the title "ILLINOIS STATEWIDE FORMS as outlined in the Official Forms 
                 'Directory produced by The Illinois Supreme Court_Commission On Access To Justice rev 2018
                 StandardizedFormsPos = propDocTitle.ToUpper.IndexOf("ILLINOIS STATEWIDE FORMS")
                 If StandardizedFormsPos < 0 Then
@@ -429,7 +429,7 @@ Friend Class DropPDF
                 Else
                     StandardizedFormsPos = StandardizedFormsPos + 24
                 End If
-                'Now eating our own tail...This farm_ is to interpret older doc titles vs newer titles
+                'Now eating our own tail...This code is to interpret older doc titles vs newer titles
                 If StandardizedFormsPos > 0 Then
                     SubStateTitle = propDocTitle.Substring(StandardizedFormsPos, propDocTitle.Length - StandardizedFormsPos)
                 End If
@@ -577,11 +577,11 @@ Friend Class DropPDF
                             Optional ByVal SourceID As String = "", _
                             Optional ByVal PageNum As Integer = 0)
         Dim Blue As PDFBrush
-        Dim BigRedBold As PDFFont
-        Dim MedRedBold As PDFFont
-        Dim TinyRedBold As PDFFont
-        Dim RegBlue As PDFFont
-        Dim RegBlack As PDFFont
+        Dim BigBold As PDFFont
+        Dim MedBold As PDFFont
+        Dim TinyBold As PDFFont
+        Dim RegItalic As PDFFont
+        Dim RegSmall As PDFFont
         Dim LineTop As Integer
         Dim dteStampDate As String
         Dim dteStampTime As String
@@ -596,15 +596,15 @@ Friend Class DropPDF
         End If
 
         Blue = New PDFBrush(New PDFRgbColor(Drawing.Color.Blue))
-        BigRedBold = New PDFFont(PDFFontFace.Helvetica, 20)
-        BigRedBold.Bold = True
-        MedRedBold = New PDFFont(PDFFontFace.Helvetica, 12)
-        MedRedBold.Bold = True
-        RegBlue = New PDFFont(PDFFontFace.Courier, 10)
-        RegBlue.Italic = True
-        TinyRedBold = New PDFFont(PDFFontFace.Helvetica, 8)
-        TinyRedBold.Bold = True
-        RegBlack = New PDFFont(PDFFontFace.TimesRoman, 6)
+        BigBold = New PDFFont(PDFFontFace.Helvetica, 20)
+        BigBold.Bold = True
+        MedBold = New PDFFont(PDFFontFace.Helvetica, 12)
+        MedBold.Bold = True
+        RegItalic = New PDFFont(PDFFontFace.Courier, 10)
+        RegItalic.Italic = True
+        TinyBold = New PDFFont(PDFFontFace.Helvetica, 8)
+        TinyBold.Bold = True
+        RegSmall = New PDFFont(PDFFontFace.TimesRoman, 6)
 
         dteStampDate = Date.Today.ToString("MMM dd, yyyy").ToUpper
         dteStampTime = Now.ToShortTimeString
@@ -644,26 +644,26 @@ Friend Class DropPDF
         Dim CrtSystem As New ARYSFT
         LineTop = LineSpace
         '3 lines stamp
-        pdfDoc.Pages(PageNumToStamp).Canvas.DrawText(StampLine1, BigRedBold, Nothing, Blue, pdfDoc.Pages(0).Width - LeftMargin, LineTop, 0, PDFTextAlign.TopRight)
+        pdfDoc.Pages(PageNumToStamp).Canvas.DrawText(StampLine1, BigBold, Nothing, Blue, pdfDoc.Pages(0).Width - RightMargin, LineTop, 0, PDFTextAlign.TopRight)
         LineTop = LineTop + LineSpace
-        pdfDoc.Pages(PageNumToStamp).Canvas.DrawText(dteStampDate, MedRedBold, Nothing, Blue, pdfDoc.Pages(0).Width - LeftMargin, LineTop, 0, PDFTextAlign.TopRight)
+        pdfDoc.Pages(PageNumToStamp).Canvas.DrawText(dteStampDate, MedBold, Nothing, Blue, pdfDoc.Pages(0).Width - RightMargin, LineTop, 0, PDFTextAlign.TopRight)
         If StampTime <> "0" Then
             LineTop = LineTop + LineSpace
-            pdfDoc.Pages(PageNumToStamp).Canvas.DrawText(dteStampTime, MedRedBold, Nothing, Blue, pdfDoc.Pages(0).Width - LeftMargin, LineTop, 0, PDFTextAlign.TopRight)
+            pdfDoc.Pages(PageNumToStamp).Canvas.DrawText(dteStampTime, MedBold, Nothing, Blue, pdfDoc.Pages(0).Width - RightMargin, LineTop, 0, PDFTextAlign.TopRight)
         End If
 
         ClerkName = CrtSystem.ClerkName
         ' Clerk names over 23 characters drop from 10 to 8 point.
-        If ClerkName.Length > 23 Then RegBlue.Size = 8
+        If ClerkName.Length > 23 Then RegItalic.Size = 8
         strCounty = CrtSystem.CountyName & " County, IL"
 
         LineTop = LineTop + 20
-        pdfDoc.Pages(PageNumToStamp).Canvas.DrawText(ClerkName, RegBlue, Nothing, Blue, pdfDoc.Pages(0).Width - LeftMargin, LineTop, 0, PDFTextAlign.TopRight)
+        pdfDoc.Pages(PageNumToStamp).Canvas.DrawText(ClerkName, RegItalic, Nothing, Blue, pdfDoc.Pages(0).Width - RightMargin, LineTop, 0, PDFTextAlign.TopRight)
         LineTop = LineTop + 10
-        pdfDoc.Pages(PageNumToStamp).Canvas.DrawText(strCounty, TinyRedBold, Nothing, Blue, pdfDoc.Pages(0).Width - LeftMargin, LineTop, 0, PDFTextAlign.TopRight)
+        pdfDoc.Pages(PageNumToStamp).Canvas.DrawText(strCounty, TinyBold, Nothing, Blue, pdfDoc.Pages(0).Width - RightMargin, LineTop, 0, PDFTextAlign.TopRight)
         If Not String.IsNullOrEmpty(StampID) Then
             LineTop = LineTop + LineSpace
-            pdfDoc.Pages(PageNumToStamp).Canvas.DrawText(StampLine2, RegBlack, Nothing, Blue, pdfDoc.Pages(0).Width - LeftMargin, LineTop, 0, PDFTextAlign.TopRight)
+            pdfDoc.Pages(PageNumToStamp).Canvas.DrawText(StampLine2, RegSmall, Nothing, Blue, pdfDoc.Pages(0).Width - RightMargin, LineTop, 0, PDFTextAlign.TopRight)
         End If
 
         ' Saving writes over the source file.
@@ -715,7 +715,6 @@ Friend Class DropPDF
     ''' <summary>
     ''' Offset from the right page edge for the right-aligned stamp.
     ''' </summary>
-    Const LeftMargin = 65
     Const RightMargin = 65
     Const LineSpace = 15 '.15 inches 15 twips   
     Const PDF4NetActivationCode As String = "PDF4NET-SERIAL-PLACEHOLDER"
