@@ -272,7 +272,7 @@ Friend Class EFile
 
         Dim intTries As Integer
         Dim intKey As Integer
-        Dim prmAdo As New DataReader
+        Dim objAdo As New DataReader
 
         GetNextSubmitKey = 0
 
@@ -283,13 +283,13 @@ Friend Class EFile
 
                     ' IfNull makes a NULL counter start at key 1. FOR UPDATE holds the row lock
                     ' until the Commit, so two clients cannot read the same value before the update.
-                    prmAdo.Connect("Begin")
-                    prmAdo.Connect("Select IfNull(KEYNUM,0) As MAXKEYNUM From GALQUE.SUBMITKEY For Update Of KEYNUM")
-                    If prmAdo.Read Then
-                        intKey = prmAdo.GetInteger("MAXKEYNUM") + 1
+                    objAdo.Connect("Begin")
+                    objAdo.Connect("Select IfNull(KEYNUM,0) As MAXKEYNUM From GALQUE.SUBMITKEY For Update Of KEYNUM")
+                    If objAdo.Read Then
+                        intKey = objAdo.GetInteger("MAXKEYNUM") + 1
                         GetNextSubmitKey = intKey
                         ' RRN = 1 assumes the counter table holds exactly one row.
-                        prmAdo.Connect("Update GALQUE.SUBMITKEY Set KEYNUM=? Where RRN(GALQUE.SUBMITKEY)=1", intKey)
+                        objAdo.Connect("Update GALQUE.SUBMITKEY Set KEYNUM=? Where RRN(GALQUE.SUBMITKEY)=1", intKey)
                     End If
                     ' Any value over 50 ends the loop, so this is the exit once the counter was read,
                     ' or found to have no row.
@@ -298,14 +298,14 @@ Friend Class EFile
                 Catch ex As RecordLockException
                     intTries += 1
                 Finally
-                    prmAdo.Connect("Commit")
+                    objAdo.Connect("Commit")
                 End Try
 
             Loop Until intTries > 50
 
         Finally
-            If Not prmAdo Is Nothing Then
-                prmAdo.Dispose()
+            If Not objAdo Is Nothing Then
+                objAdo.Dispose()
             End If
         End Try
 
@@ -317,7 +317,7 @@ Friend Class EFile
     ''' </summary>
     Private Sub CalculateFilingDateTime(Optional ByRef prmDateChange As Boolean = False)
 
-        Dim prmAdo As New DataReader
+        Dim objAdo As New DataReader
         Dim blnFound As Boolean
         Dim dteOriginal As DateTime
         Dim lngTime As Short
@@ -341,8 +341,8 @@ Friend Class EFile
                     dteSubmit = dteSubmit.AddDays(2)
             End Select
 
-            prmAdo.Connect("Select STPCDT From GALCRT.STPDAT Where STPRTP=? and STPCDT = ?", "H", GetDateAsInteger(dteSubmit, "yyyyMMdd"))
-            If prmAdo.HasRows Then
+            objAdo.Connect("Select STPCDT From GALCRT.STPDAT Where STPRTP=? and STPCDT = ?", "H", GetDateAsInteger(dteSubmit, "yyyyMMdd"))
+            If objAdo.HasRows Then
                 blnFound = False
                 dteSubmit = dteSubmit.AddDays(1)
             Else
@@ -351,9 +351,9 @@ Friend Class EFile
 
         Loop
 
-        prmAdo.Close()
-        prmAdo.Dispose()
-        prmAdo = Nothing
+        objAdo.Close()
+        objAdo.Dispose()
+        objAdo = Nothing
 
         ' A moved filing is stamped at time 0, the start of the new business day. Only a same-day
         ' filing gets the current server time.
@@ -393,7 +393,7 @@ Friend Class EFile
     ''' </summary>
     Private Function WriteToGALQUE(ByVal prmStatus As EFileStatus, Optional ByVal prmNewKey As Integer = 0, Optional ByVal prmAssignment As String = "") As Integer
 
-        Dim prmXMLDoc As String
+        Dim strXMLDoc As String
 
         WriteToGALQUE = 0
 
@@ -405,7 +405,7 @@ Friend Class EFile
                 WriteToGALQUE = GetNextSubmitKey()
             End If
 
-            prmXMLDoc = XmlDoc.InnerXml
+            strXMLDoc = XmlDoc.InnerXml
 
             ' Any assignment forces the status to UnderReview, whatever status the caller passed
             ' in.
@@ -422,7 +422,7 @@ Friend Class EFile
             "SBMCHGDAT,SBMCHGTIM) Values(?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)",
             WriteToGALQUE, CInt(propSubmissionType), CInt(propFilingSourceID), CInt(prmStatus), propUserID,
             propSubmitDate, CInt(propSubmitTime), propSubmitCaseYear, propSubmitCaseType, propSubmitCaseSequence,
-            propSubmitCaseLitigantType, propSubmitCaseLitigantSequence, propSubmitMessage, prmXMLDoc,
+            propSubmitCaseLitigantType, propSubmitCaseLitigantSequence, propSubmitMessage, strXMLDoc,
             0, "", "", prmAssignment, 0, 0, 0, 0, 0, "N", 0, propUserID, GetDateAsInteger(Date.Today, "yyyyMMdd"), GetFilingTime())
 
         Catch ex As Exception
@@ -441,13 +441,13 @@ Friend Class EFile
 
         ' XmlDocument allows one root element, so an EFile instance can build only one submission.
         ' A second call would append a second root.
-        Dim xmlSBM, xmlCaseElement, xmlLit, xmlLitRS, xmlrsn, xmlAtty As XmlElement
-        Dim prmGenSeq As GENSEQ
-        Dim prmNextEDocKey As Integer
-        Dim prmDocID As String
+        Dim xmlSBM, xmlCaseElement, xmlFiling, xmlLitRS, xmlrsn, xmlDocElement As XmlElement
+        Dim objGenSeq As GENSEQ
+        Dim intNextEDocKey As Integer
+        Dim strDocID As String
         Dim intDocCount As Integer
         Dim objDoc As EFileDocs
-        Dim prmComputerName As String
+        Dim strComputerName As String
         Dim blnDateChange As Boolean
 
         blnDateChange = False
@@ -457,7 +457,7 @@ Friend Class EFile
 
         ' One key is used for every XID, the Filing ID and SBMKEY. It is passed to WriteToGALQUE
         ' so no second key is drawn.
-        prmNextEDocKey = GetNextSubmitKey()
+        intNextEDocKey = GetNextSubmitKey()
 
         xmlSBM = XmlDoc.CreateElement("Submission")
 
@@ -474,15 +474,15 @@ Friend Class EFile
             xmlSBM.SetAttribute("Processing", EFileProcessing.jmAssign)
         End If
 
-        prmComputerName = DropBoxSubs.CleanUpString(System.Environment.MachineName.ToString())
+        strComputerName = DropBoxSubs.CleanUpString(System.Environment.MachineName)
 
-        xmlSBM.SetAttribute("ComputerName", prmComputerName)
+        xmlSBM.SetAttribute("ComputerName", strComputerName)
         xmlSBM.SetAttribute("WindowsID", WindowsUser.GetUserID)
 
         XmlDoc.AppendChild(xmlSBM)
 
         xmlCaseElement = XmlDoc.CreateElement("Case")
-        xmlCaseElement.SetAttribute("XID", prmNextEDocKey.ToString())
+        xmlCaseElement.SetAttribute("XID", intNextEDocKey.ToString())
         xmlCaseElement.SetAttribute("MASYER", propSubmitCaseYear.ToString())
         xmlCaseElement.SetAttribute("MASTYP", propSubmitCaseType)
         xmlCaseElement.SetAttribute("MASSEQ", propSubmitCaseSequence.ToString())
@@ -491,7 +491,7 @@ Friend Class EFile
         xmlSBM.AppendChild(xmlCaseElement)
 
         xmlLitRS = XmlDoc.CreateElement("Litigant")
-        xmlLitRS.SetAttribute("XID", prmNextEDocKey.ToString())
+        xmlLitRS.SetAttribute("XID", intNextEDocKey.ToString())
         xmlLitRS.SetAttribute("MASLTP", propSubmitCaseLitigantType)
         xmlLitRS.SetAttribute("MASLIT", propSubmitCaseLitigantSequence.ToString())
         xmlLitRS.SetAttribute("MASNAM", propSubmitLitName)
@@ -523,47 +523,47 @@ Friend Class EFile
 
         End If
 
-        prmGenSeq = New GENSEQ()
+        objGenSeq = New GENSEQ()
 
-        xmlLit = XmlDoc.CreateElement("Filing")
+        xmlFiling = XmlDoc.CreateElement("Filing")
 
-        xmlLit.SetAttribute("ID", prmNextEDocKey.ToString())
+        xmlFiling.SetAttribute("ID", intNextEDocKey.ToString())
 
         ''The fields needed when submitting a document.
         ''
         ''WARNING::::
         ''Do not remove these fields please
-        xmlLit.SetAttribute("FromARN", "0")
-        xmlLit.SetAttribute("Date", propSubmitDate.ToString())
-        xmlLit.SetAttribute("Time", propSubmitTime)
-        xmlLitRS.AppendChild(xmlLit)
+        xmlFiling.SetAttribute("FromARN", "0")
+        xmlFiling.SetAttribute("Date", propSubmitDate.ToString())
+        xmlFiling.SetAttribute("Time", propSubmitTime)
+        xmlLitRS.AppendChild(xmlFiling)
 
         For intDocCount = 1 To propEFileDocs.Count()
 
             ' Each document gets its own ID from the EDOCID sequence, e.g. "I5012". This ID is
             ' used for the XML XID and the GALTEMP file name.
-            prmDocID = "I" & prmGenSeq.GetNextSequence("EDOCID").ToString()
+            strDocID = "I" & objGenSeq.GetNextSequence("EDOCID").ToString()
 
             objDoc = propEFileDocs.Item(intDocCount)
 
-            xmlAtty = XmlDoc.CreateElement("Document")
-            xmlAtty.SetAttribute("XID", prmDocID)
-            xmlAtty.SetAttribute("Title", objDoc.DocDesc)
-            xmlAtty.SetAttribute("Secured", objDoc.Secured)
-            xmlLit.AppendChild(xmlAtty)
+            xmlDocElement = XmlDoc.CreateElement("Document")
+            xmlDocElement.SetAttribute("XID", strDocID)
+            xmlDocElement.SetAttribute("Title", objDoc.DocDesc)
+            xmlDocElement.SetAttribute("Secured", objDoc.Secured)
+            xmlFiling.AppendChild(xmlDocElement)
             ' A failed copy returns False at once, and no queue row is written for the submission.
-            If Not SaveFilingDocToGALTEMP(objDoc.OrigLocation(), prmDocID) Then
+            If Not SaveFilingDocToGALTEMP(objDoc.OrigLocation(), strDocID) Then
                 Return False
             End If
 
         Next
 
         ''Puts in e-File information so it can be put in the database.
-        Dim intReturn As Boolean = WriteToGALQUE(EFileStatus.jmNew, prmNextEDocKey, prmAssignment) > 0
+        Dim blnReturn As Boolean = WriteToGALQUE(EFileStatus.jmNew, intNextEDocKey, prmAssignment) > 0
 
-        prmGenSeq.Dispose()
+        objGenSeq.Dispose()
 
-        Return intReturn
+        Return blnReturn
 
     End Function
 
