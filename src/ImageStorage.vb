@@ -95,7 +95,6 @@ Friend Class ImageStorage
             Input = New FileStream(prmInputFile, FileMode.Open, FileAccess.Read)
             Output = New FileStream(prmOutputFile, FileMode.OpenOrCreate, FileAccess.Write)
             Output.SetLength(0)
-            Dim nTotalLen As Long = Input.Length
             RMCrypto = New RijndaelManaged()
             If prmDirection = CryptoAction.jmEncrypt Then
                 TSD = RMCrypto.CreateEncryptor(KeyWord, IVWord)
@@ -226,14 +225,14 @@ Friend Class ImageStorage
                     'Not a fatal error
                 End Try
                 If prmEncryptedFile Then
-                    If Not EncryptDecryptFile(prmFilePath, strTempFileName, 2) Then File.Delete(strTempFileName) : strTempFileName = String.Empty 'decrypt into tempdoc; on failure no path
+                    If Not EncryptDecryptFile(prmFilePath, strTempFileName, CryptoAction.jmDecrypt) Then File.Delete(strTempFileName) : strTempFileName = String.Empty 'decrypt into tempdoc; on failure no path
                 Else
                     File.Copy(prmFilePath, strTempFileName, True)
                 End If
             End If
         Else
             If prmEncryptedFile Then
-                If Not EncryptDecryptFile(prmFilePath, strTempFileName, 2) Then File.Delete(strTempFileName) : strTempFileName = String.Empty 'decrypt into tempdoc; on failure no path
+                If Not EncryptDecryptFile(prmFilePath, strTempFileName, CryptoAction.jmDecrypt) Then File.Delete(strTempFileName) : strTempFileName = String.Empty 'decrypt into tempdoc; on failure no path
             Else
                 File.Copy(prmFilePath, strTempFileName, True)
             End If
@@ -243,7 +242,7 @@ Friend Class ImageStorage
 
     Public Function DecryptDoc(ByVal prmOrigFilePath As String, ByVal prmNewFilePath As String) As String
         If File.Exists(prmNewFilePath) = False Then
-            If Not EncryptDecryptFile(prmOrigFilePath, prmNewFilePath, 2) Then File.Delete(prmNewFilePath) : prmNewFilePath = String.Empty 'decrypt into tempdoc; on failure no path
+            If Not EncryptDecryptFile(prmOrigFilePath, prmNewFilePath, CryptoAction.jmDecrypt) Then File.Delete(prmNewFilePath) : prmNewFilePath = String.Empty 'decrypt into tempdoc; on failure no path
         End If
         DecryptDoc = prmNewFilePath
     End Function

@@ -36,9 +36,9 @@ Friend Class SignatureStore
         Dim SourceFileContents(4096) As Byte
         Dim bytesRead As Integer
         Dim cst As Security.Cryptography.CryptoStream
-        Dim Rgb As System.Security.Cryptography.RijndaelManaged
+        Dim RMCrypto As System.Security.Cryptography.RijndaelManaged
         Dim icr As System.Security.Cryptography.ICryptoTransform
-        Dim bTF As Boolean = False
+        Dim retVal As Boolean = False
         Try
             Input = New IO.FileStream(prmInputFile, IO.FileMode.Open, IO.FileAccess.Read)
 
@@ -46,12 +46,11 @@ Friend Class SignatureStore
             Output = New IO.FileStream(prmOutputFile, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
             Output.SetLength(0)
 
-            Dim TotalBytes As Long = Input.Length
-            Rgb = New System.Security.Cryptography.RijndaelManaged
+            RMCrypto = New System.Security.Cryptography.RijndaelManaged
             If prmDirection = CryptoAction.jmEncrypt Then
-                icr = Rgb.CreateEncryptor(KeyWord, IVWord)
+                icr = RMCrypto.CreateEncryptor(KeyWord, IVWord)
             Else
-                icr = Rgb.CreateDecryptor(KeyWord, IVWord)
+                icr = RMCrypto.CreateDecryptor(KeyWord, IVWord)
             End If
             cst = New System.Security.Cryptography.CryptoStream(Output, icr, Security.Cryptography.CryptoStreamMode.Write)
             bytesRead = Input.Read(SourceFileContents, 0, SourceFileContents.Length)
@@ -67,16 +66,16 @@ Friend Class SignatureStore
             Array.Clear(SourceFileContents, 0, SourceFileContents.GetUpperBound(0))
             icr.Dispose()
             icr = Nothing
-            Rgb = Nothing
-            bTF = True
+            RMCrypto = Nothing
+            retVal = True
         Catch Ex As Exception
-            Dim eMSG As String
+            Dim strMessage As String
             If prmDirection = CryptoAction.jmEncrypt Then
-                eMSG = "Error trying to save file." & Ex.Message
+                strMessage = "Error trying to save file." & Ex.Message
             Else
-                eMSG = "Error trying to retrieve file. " & Ex.Message
+                strMessage = "Error trying to retrieve file. " & Ex.Message
             End If
-            MsgBox(eMSG, MsgBoxStyle.Critical, "PCJIMS Imaging - Error")
+            MsgBox(strMessage, MsgBoxStyle.Critical, "PCJIMS Imaging - Error")
         Finally
             If Input IsNot Nothing Then
                 Input.Close()
@@ -89,7 +88,7 @@ Friend Class SignatureStore
             End If
 
         End Try
-        Return bTF
+        Return retVal
     End Function
 
     Public Function DecryptDoc(prmFilePath As String,
@@ -125,19 +124,19 @@ Friend Class SignatureStore
     End Function
 
     Public Function GetSignature(prmUserID As String) As IO.MemoryStream
-        Dim jmStream As IO.MemoryStream = Nothing
+        Dim sigStream As IO.MemoryStream = Nothing
         Dim dr As DataReader = New DataReader
         dr.Connect("Select SIGIMG from GALGEN.GENSIG where SIGUSR = ?", prmUserID)
         If dr.HasRows Then
             dr.Read()
-            Dim jArray() As Byte = dr.GetBytes("SIGIMG")
+            Dim encodedBytes() As Byte = dr.GetBytes("SIGIMG")
             Dim TempFile As String = GetTempFolder(True) & "JITemp" & FreeFile() & ".tmp"
-            Dim jArray2() As Byte
-            IO.File.WriteAllBytes(TempFile, jArray)
+            Dim imageBytes() As Byte
+            IO.File.WriteAllBytes(TempFile, encodedBytes)
             Dim DecryptedFile As String = DecryptDoc(TempFile, True)
             If DecryptedFile <> "" Then
-                jArray2 = IO.File.ReadAllBytes(DecryptedFile)
-                jmStream = New IO.MemoryStream(jArray2)
+                imageBytes = IO.File.ReadAllBytes(DecryptedFile)
+                sigStream = New IO.MemoryStream(imageBytes)
             End If
             Try
                 IO.File.Delete(TempFile)
@@ -153,7 +152,7 @@ Friend Class SignatureStore
         dr.Close()
         dr.Dispose()
         dr = Nothing
-        Return jmStream
+        Return sigStream
     End Function
 
     Public Sub New()
