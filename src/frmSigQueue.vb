@@ -11,7 +11,7 @@ Friend Class frmSigQueue
     Private UserID As String
 
     ''' <summary>
-    ''' These match Node.Level; the code also tests the literals 0, 1 and 2.
+    ''' These match Node.Level: a case row, its litigant rows and its document rows.
     ''' </summary>
     Private Const jmCaseLevel As Integer = 0
     Private Const jmLitigantLevel As Integer = 1
@@ -78,23 +78,23 @@ Friend Class frmSigQueue
                         ' The new document row takes the index lLastChildRow, so the following
                         ' calls write to that row.
                         lLastChildRow = grd.GetLastChildRowForAdd(lRow, False)
-                        grd.AddItem(vbTab & vbTab & sFileName & vbTab & vbTab & prmFilePath, lLastChildRow, 2, True, Nothing) 'Add the doc to the current case.
+                        grd.AddItem(vbTab & vbTab & sFileName & vbTab & vbTab & prmFilePath, lLastChildRow, jmDocLevel, True, Nothing) 'Add the doc to the current case.
                         grd.ItemString(lLastChildRow, "FORMID") = oDropPdf.FormID
                         grd.ItemString(lLastChildRow, "STATUS") = jmUnlock
                         grd.CellCheckedBoolean(lLastChildRow, "SECURE") = False
                     Else
                         'Add a new case
-                        grd.AddItem(vbTab & oDropPdf.CaseNo, grd.Rows.Count, 0, True, Nothing)
+                        grd.AddItem(vbTab & oDropPdf.CaseNo, grd.Rows.Count, jmCaseLevel, True, Nothing)
                         grd.ItemShort(grd.Rows.Count - 1, "CASEYEAR") = oDropPdf.CaseYear
                         grd.ItemString(grd.Rows.Count - 1, "CASETYPE") = oDropPdf.CaseType
                         grd.ItemInteger(grd.Rows.Count - 1, "CASESEQ") = oDropPdf.CaseSequence
                         For i As Integer = 0 To oCase.Litigants.Count - 1
                             oLitigant = oCase.Litigants(i)
-                            grd.AddItem(vbTab & oLitigant.LitigantType & CStr(oLitigant.LitigantNum) & " " & oLitigant.LitName, grd.Rows.Count, 1, True, Nothing)
+                            grd.AddItem(vbTab & oLitigant.LitigantType & CStr(oLitigant.LitigantNum) & " " & oLitigant.LitName, grd.Rows.Count, jmLitigantLevel, True, Nothing)
                         Next
                         ' Added after all litigant rows, so the document is the last row of the
                         ' new case.
-                        grd.AddItem(vbTab & vbTab & sFileName & vbTab & vbTab & prmFilePath, grd.Rows.Count, 2, True, Nothing) 'Add the doc to the current case.
+                        grd.AddItem(vbTab & vbTab & sFileName & vbTab & vbTab & prmFilePath, grd.Rows.Count, jmDocLevel, True, Nothing) 'Add the doc to the current case.
                         grd.ItemString(grd.Rows.Count - 1, "FORMID") = oDropPdf.FormID
                         grd.ItemString(grd.Rows.Count - 1, "STATUS") = jmUnlock
                         grd.CellCheckedBoolean(grd.Rows.Count - 1, "SECURE") = False
@@ -102,16 +102,16 @@ Friend Class frmSigQueue
                 Else
                     ' CASEYEAR, CASETYPE and CASESEQ are not written for this case row, and SECURE
                     ' is not set on its document row.
-                    grd.AddItem(vbTab & oDropPdf.CaseNo, grd.Rows.Count, 0, True, Nothing)
-                    grd.AddItem(vbTab & "CASE NOT IN GARROVAN", grd.Rows.Count, 1, True, Nothing)
-                    grd.AddItem(vbTab & vbTab & sFileName & vbTab & vbTab & prmFilePath, grd.Rows.Count, 2, True, Nothing) 'Add the doc to the current case.
+                    grd.AddItem(vbTab & oDropPdf.CaseNo, grd.Rows.Count, jmCaseLevel, True, Nothing)
+                    grd.AddItem(vbTab & "CASE NOT IN GARROVAN", grd.Rows.Count, jmLitigantLevel, True, Nothing)
+                    grd.AddItem(vbTab & vbTab & sFileName & vbTab & vbTab & prmFilePath, grd.Rows.Count, jmDocLevel, True, Nothing) 'Add the doc to the current case.
                     grd.ItemString(grd.Rows.Count - 1, "FORMID") = oDropPdf.FormID
                     grd.ItemString(grd.Rows.Count - 1, "STATUS") = jmUnlock
                 End If
                 oCase.Dispose()
             Else
-                grd.AddItem(vbTab & oDropPdf.CaseNo, grd.Rows.Count, 0, True, Nothing)
-                grd.AddItem(vbTab & "Litigant" & vbTab & sFileName & vbTab & vbTab & prmFilePath, grd.Rows.Count, 1, True, Nothing)
+                grd.AddItem(vbTab & oDropPdf.CaseNo, grd.Rows.Count, jmCaseLevel, True, Nothing)
+                grd.AddItem(vbTab & "Litigant" & vbTab & sFileName & vbTab & vbTab & prmFilePath, grd.Rows.Count, jmLitigantLevel, True, Nothing)
 
             End If
             oDropPdf.Dispose()
@@ -135,14 +135,14 @@ Friend Class frmSigQueue
         mnuPopUpGridSendInbox.Enabled = False
 
         Select Case grd.Rows(prmRow).Node.Level
-            Case 0
+            Case jmCaseLevel
                 mnuPopUpGridEditCase.Enabled = True
                 If grd.ItemShort(prmRow, "CASEYEAR") > 0 Then
                     mnuPopUpGridSendInbox.Enabled = True
                 End If
 
-            Case 1
-            Case 2
+            Case jmLitigantLevel
+            Case jmDocLevel
                 If grd.ItemString(prmRow, "STATUS") = jmUnlock Then
                     mnuPopUpGridDelete.Enabled = True
                     If grd.ItemShort(grd.GetNodeRow(prmRow, NodeTypeEnum.Root), "CASEYEAR") > 0 Then
@@ -192,7 +192,7 @@ Friend Class frmSigQueue
     ''' </summary>
     Private Sub CheckForLocks()
         For i As Integer = grd.Rows.Fixed To grd.Rows.Count - 1
-            If grd.Rows(i).Node.Level = 2 Then
+            If grd.Rows(i).Node.Level = jmDocLevel Then
                 If LockQ.IsLockedSigQ(grd.ItemString(i, "DOCPATH")) = True Then
                     'Mark the doc as locked to indicate the doc can not be opened by the user.
                     grd.ItemString(i, "STATUS") = jmLock
@@ -211,7 +211,7 @@ Friend Class frmSigQueue
         Dim CaseRow As Integer
         CaseRow = grd.GetNodeRow(DocRow, NodeTypeEnum.Root)
         For i As Integer = DocRow To CaseRow Step -1
-            If grd.Rows(i).Node.Level = 2 Then
+            If grd.Rows(i).Node.Level = jmDocLevel Then
                 DeleteFile(grd.ItemString(i, "DOCPATH"))
             End If
 
@@ -220,29 +220,29 @@ Friend Class frmSigQueue
     End Sub
     ''' <summary>
     ''' Edit Case is enabled only on case rows. Row lRow + 1 is the first litigant row, which gets
-    ''' the county, name and year text.
+    ''' the litigant's name, type and number.
     ''' </summary>
     Private Sub mnuPopUpGridEditCase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPopUpGridEditCase.Click
         Dim iYear As Short
         Dim sType As String
         Dim lNumber As Integer
-        Dim sName As String
-        Dim lCaseYear As Short
-        Dim sCounty As String
+        Dim sLitigantType As String
+        Dim iLitigantNum As Short
+        Dim sLitigantName As String
         Dim lRow As Integer = grd.Row
 
         iYear = grd.ItemShort(grd.Row, "CASEYEAR")
         sType = grd.ItemString(grd.Row, "CASETYPE")
         lNumber = grd.ItemInteger(grd.Row, "CASESEQ")
 
-        sName = String.Empty
-        sCounty = String.Empty
+        sLitigantType = String.Empty
+        sLitigantName = String.Empty
 
-        If OpenForms.CaseAndLitigant(iYear, sType, lNumber, sName, lCaseYear, sCounty, grd.ItemString(lRow, "DOCNAME"), True) = True Then
+        If OpenForms.CaseAndLitigant(iYear, sType, lNumber, sLitigantType, iLitigantNum, sLitigantName, grd.ItemString(lRow, "DOCNAME"), True) = True Then
             ' The case values are filled in by the dialog through its ByRef arguments.
             Dim sCaseNum As String = FormatGALNumbers.FormatCaseNumber(iYear, sType, lNumber, Nothing, 0, True)
             grd.ItemString(lRow, "CASENUM") = sCaseNum
-            grd.ItemString(lRow + 1, "CASENUM") = sCounty & " " & sName & "-" & CStr(lCaseYear)
+            grd.ItemString(lRow + 1, "CASENUM") = sLitigantName & " " & sLitigantType & "-" & CStr(iLitigantNum)
             'Make associations for future.
             grd.ItemShort(grd.Row, "CASEYEAR") = iYear
             grd.ItemString(grd.Row, "CASETYPE") = sType
@@ -265,7 +265,7 @@ Friend Class frmSigQueue
 
         lDocRow = grd.Row
         DeleteFile(grd.ItemString(lDocRow, "DOCPATH"))
-        If grd.Rows(lDocRow - 1).Node.Level = 2 OrElse (lDocRow + 1 < grd.Rows.Count AndAlso grd.Rows(lDocRow + 1).Node.Level = 2) Then
+        If grd.Rows(lDocRow - 1).Node.Level = jmDocLevel OrElse (lDocRow + 1 < grd.Rows.Count AndAlso grd.Rows(lDocRow + 1).Node.Level = jmDocLevel) Then
             DeleteFile(grd.ItemString(lDocRow, "DOCPATH"))
             grd.Rows.Delete(lDocRow, "OLDRCD")
         Else
@@ -305,9 +305,9 @@ Friend Class frmSigQueue
 
         For lChildRow = lParentRow + 1 To grd.Rows.Count - 1
             Select Case grd.Rows(lChildRow).Node.Level
-                Case 0
+                Case jmCaseLevel
                     Exit For
-                Case 2
+                Case jmDocLevel
                     iDocCnt += 1
                     oEDoc = New EFileDocs
                     oEDoc.OrigLocation = grd.ItemString(lChildRow, "DOCPATH")
