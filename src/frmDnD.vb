@@ -32,10 +32,10 @@ Public Class frmDnD
         grdMultiDoc.RemoveNonFixedRows()
         LastMultiDropRow = 0
 
-        grdMultiDoc.AddItem(jmCaptionLeadDoc & vbTab & False & vbTab & False & vbTab & vbTab & False, grdMultiDoc.Rows.Count, 0, True)
+        grdMultiDoc.AddItem(jmCaptionLeadDoc & vbTab & False & vbTab & False & vbTab & vbTab & False, grdMultiDoc.Rows.Count, jmLeadDocLevel, True)
         grdMultiDoc.ProtectCell(grdMultiDoc.Rows.Count - 1, 0)
         For IntCntr = 2 To 10
-            grdMultiDoc.AddItem(jmCaptionAddDoc & vbTab & False & vbTab & vbTab & vbTab & False, grdMultiDoc.Rows.Count, 1, True)
+            grdMultiDoc.AddItem(jmCaptionAddDoc & vbTab & False & vbTab & vbTab & vbTab & False, grdMultiDoc.Rows.Count, jmDocLevel, True)
             ' Additional rows lock columns 0 and 1; the lead row locks only column 0.
             grdMultiDoc.ProtectCellRange(grdMultiDoc.Rows.Count - 1, 0, grdMultiDoc.Rows.Count - 1, 1)
             grdMultiDoc.SetCellStyle(grdMultiDoc.Rows.Count - 1, "ASSIGN", grdMultiDoc.DeadStyle)
@@ -169,21 +169,21 @@ Public Class frmDnD
             End If
         Else
             If grdMultiDoc.Row > 0 Then
-                Dim intWhatRowDeleteRow As Integer
-                intWhatRowDeleteRow = grdMultiDoc.Row
-                If intWhatRowDeleteRow <= LastMultiDropRow Then LastMultiDropRow -= 1
+                Dim intDeletedRow As Integer
+                intDeletedRow = grdMultiDoc.Row
+                If intDeletedRow <= LastMultiDropRow Then LastMultiDropRow -= 1
                 grdMultiDoc.Rows.Remove(grdMultiDoc.Row)
                 ' Deleting the lead promotes the next row to level 0 and renames it if it is a
                 ' placeholder. After any delete a placeholder row is appended when the grid no
                 ' longer ends in one.
-                If intWhatRowDeleteRow = 1 Then
+                If intDeletedRow = 1 Then
                     grdMultiDoc.Rows(1).Node.Level = jmLeadDocLevel
                     If grdMultiDoc.ItemString(1, 0) = jmCaptionAddDoc Then
                         grdMultiDoc.ItemString(1, 0) = jmCaptionLeadDoc
                     End If
                 End If
                 If Not grdMultiDoc.ItemString(grdMultiDoc.Rows.Count - 1, 0) = jmCaptionAddDoc Then
-                    grdMultiDoc.AddItem(jmCaptionAddDoc, grdMultiDoc.Rows.Count, 1, True)
+                    grdMultiDoc.AddItem(jmCaptionAddDoc, grdMultiDoc.Rows.Count, jmDocLevel, True)
                     grdMultiDoc.ProtectCellRange(grdMultiDoc.Rows.Count - 1, 0, grdMultiDoc.Rows.Count - 1, 1)
                 End If
             End If
@@ -414,7 +414,7 @@ Public Class frmDnD
                 ' Once the last row is filled, each file appends another "Additional Document"
                 ' placeholder at level 1, so an empty row is always left to drop into.
                 If LastMultiDropRow >= grdMultiDoc.Rows.Count - 1 Then
-                    grdMultiDoc.AddItem(jmCaptionAddDoc, grdMultiDoc.Rows.Count, 1, True)
+                    grdMultiDoc.AddItem(jmCaptionAddDoc, grdMultiDoc.Rows.Count, jmDocLevel, True)
                     grdMultiDoc.ProtectCellRange(grdMultiDoc.Rows.Count - 1, 0, grdMultiDoc.Rows.Count - 1, 1)
                 End If
             Next

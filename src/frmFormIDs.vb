@@ -101,7 +101,7 @@ Friend Class frmFormIDs
                     grd.Rows(i).Visible = True
                 Case ViewMode.jmCivil
                     ' Only level-0 rows hold CASETYPE. A form row follows its parent's case type.
-                    If grd.Rows(i).Node.Level = 0 Then
+                    If grd.Rows(i).Node.Level = jmIDLevel Then
                         If grd.ItemShort(i, "CASETYPE") = jmCivType Or grd.ItemShort(i, "CASETYPE") = jmBothType Then
                             grd.Rows(i).Visible = True
                         Else
@@ -116,7 +116,7 @@ Friend Class frmFormIDs
                         End If
                     End If
                 Case ViewMode.jmCriminal
-                    If grd.Rows(i).Node.Level = 0 Then
+                    If grd.Rows(i).Node.Level = jmIDLevel Then
                         If grd.ItemShort(i, "CASETYPE") = jmCrmType Or grd.ItemShort(i, "CASETYPE") = jmBothType Then
                             grd.Rows(i).Visible = True
                         Else
@@ -183,21 +183,21 @@ Friend Class frmFormIDs
     Private Sub mnuViewAll_Click(sender As Object, e As EventArgs) Handles mnuViewAll.Click
         SetViewMenus(ViewMode.jmAll)
         ShowHideCaseTypes(ViewMode.jmAll)
-        ' LastView uses the ViewMode order: 0 All, 1 Civil, 2 Criminal. Load casts it back to
-        ' ViewMode.
-        LastView = 0
+        ' LastView keeps the ViewMode as its number, which is saved on closing and read back in
+        ' Load.
+        LastView = ViewMode.jmAll
     End Sub
 
     Private Sub mnuViewCivil_Click(sender As Object, e As EventArgs) Handles mnuViewCivil.Click
         SetViewMenus(ViewMode.jmCivil)
         ShowHideCaseTypes(ViewMode.jmCivil)
-        LastView = 1
+        LastView = ViewMode.jmCivil
     End Sub
 
     Private Sub mnuViewCriminal_Click(sender As Object, e As EventArgs) Handles mnuViewCriminal.Click
         SetViewMenus(ViewMode.jmCriminal)
         ShowHideCaseTypes(ViewMode.jmCriminal)
-        LastView = 2
+        LastView = ViewMode.jmCriminal
     End Sub
 
     Private Sub mnuFileExit_Click(sender As Object, e As EventArgs) Handles mnuFileExit.Click
@@ -237,7 +237,7 @@ Friend Class frmFormIDs
     ''' Add is enabled only on file code rows. Edit and Delete are enabled only on form rows.
     ''' </summary>
     Private Sub grd_ContextMenuOpening(sender As Object, e As Grid.ContextMenuEventArgs) Handles grd.ContextMenuOpening
-        If grd.Rows(e.Row).Node.Level = 0 Then
+        If grd.Rows(e.Row).Node.Level = jmIDLevel Then
             mnuPopUpAdd.Enabled = True
             mnuPopUpDelete.Enabled = False
             mnuPopUpEdit.Enabled = False
@@ -250,7 +250,7 @@ Friend Class frmFormIDs
 
     Private Sub grd_DoubleClick(sender As Object, e As EventArgs) Handles grd.DoubleClick
         If grd.Row > grd.Rows.Fixed Then
-            If grd.Rows(grd.Row).Node.Level = 1 Then
+            If grd.Rows(grd.Row).Node.Level = jmFormLevel Then
                 OpenEdit(grd.Row, EditMode.jmEdit)
             End If
         End If
