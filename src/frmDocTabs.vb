@@ -56,7 +56,7 @@ Friend Class frmDocTabs
         tabViewer.SelectedTab.Controls.Item(0).Dock = DockStyle.Fill
     End Sub
 
-    Private Sub frmImgTabs_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmDocTabs_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Me.Text = Me.Text & FormatGALNumbers.FormatCaseNumber(CaseYear, CaseType, CaseSequence, Nothing, 0, True)
 

@@ -27,7 +27,7 @@ Partial Class frmEditFormIDs
         Me.lblFilingTypes = New System.Windows.Forms.Label()
         Me.btnSave = New System.Windows.Forms.Button()
         Me.btnCancel = New System.Windows.Forms.Button()
-        Me.lblFromIDs = New System.Windows.Forms.Label()
+        Me.lblFormIDs = New System.Windows.Forms.Label()
         Me.mnuPopup = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.mnuPopupDelete = New System.Windows.Forms.ToolStripMenuItem()
         Me.txtFormID = New OBVOTIXAlphamericBox(Me.components)
@@ -63,13 +63,13 @@ Partial Class frmEditFormIDs
         Me.btnCancel.Text = "&Cancel"
         Me.btnCancel.UseVisualStyleBackColor = True
         '
-        'lblFromIDs
+        'lblFormIDs
         '
-        Me.lblFromIDs.Location = New System.Drawing.Point(10, 47)
-        Me.lblFromIDs.Name = "lblFromIDs"
-        Me.lblFromIDs.Size = New System.Drawing.Size(74, 13)
-        Me.lblFromIDs.TabIndex = 2
-        Me.lblFromIDs.Text = "Form ID:"
+        Me.lblFormIDs.Location = New System.Drawing.Point(10, 47)
+        Me.lblFormIDs.Name = "lblFormIDs"
+        Me.lblFormIDs.Size = New System.Drawing.Size(74, 13)
+        Me.lblFormIDs.TabIndex = 2
+        Me.lblFormIDs.Text = "Form ID:"
         '
         'mnuPopup
         '
@@ -131,7 +131,7 @@ Partial Class frmEditFormIDs
         Me.Controls.Add(Me.lblFormName)
         Me.Controls.Add(Me.txtDocName)
         Me.Controls.Add(Me.txtFormID)
-        Me.Controls.Add(Me.lblFromIDs)
+        Me.Controls.Add(Me.lblFormIDs)
         Me.Controls.Add(Me.btnSave)
         Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.lblFilingTypes)
@@ -149,7 +149,7 @@ Partial Class frmEditFormIDs
     Friend WithEvents lblFilingTypes As System.Windows.Forms.Label
     Friend WithEvents btnSave As System.Windows.Forms.Button
     Friend WithEvents btnCancel As System.Windows.Forms.Button
-    Friend WithEvents lblFromIDs As System.Windows.Forms.Label
+    Friend WithEvents lblFormIDs As System.Windows.Forms.Label
     Friend WithEvents mnuPopup As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents mnuPopupDelete As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents txtFormID As obvotix.OBVOTIXAlphamericBox

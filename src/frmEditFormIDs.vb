@@ -146,11 +146,11 @@ Friend Class frmEditFormIDs
         btnSave.Enabled = True
     End Sub
 
-    Private Sub frmEdit_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+    Private Sub frmEditFormIDs_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
         ScreenPos.CheckScreenPos(Me, False, True, True, True)
     End Sub
 
-    Private Sub frmEdit_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmEditFormIDs_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ado = New OBVOTIX.Connection.DataReader()
         FormIDs = New IMGFORMIDS()
         EditMode = False
@@ -176,7 +176,7 @@ Friend Class frmEditFormIDs
         e.Cancel = FormFunctions.QuerySave(btnSave)
     End Sub
 
-    Private Sub frmEdit_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
+    Private Sub frmEditFormIDs_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         ado.Dispose()
         FormIDs.Dispose()
         ScreenPos.SaveScreenPos(Me)
