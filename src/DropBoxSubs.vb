@@ -164,13 +164,12 @@ Friend Module DropBoxSubs
 
     Public Function GetTempLocation() As String
         Dim TempFolder As String
-        Dim OldACL As System.Security.AccessControl.DirectorySecurity
+        Dim NewACL As System.Security.AccessControl.DirectorySecurity
         Dim ACLAccessRule As System.Security.AccessControl.FileSystemAccessRule
         Dim DirInfo As System.IO.DirectoryInfo
         Dim User As String
-        Dim ISync As Boolean = True
 
-        TempFolder = FolderFunctions.GetTempFolder(ISync)
+        TempFolder = FolderFunctions.GetTempFolder(True)
 
         TempFolder += "PCJDropBox\"
 
@@ -184,14 +183,14 @@ Friend Module DropBoxSubs
                 User = System.Environment.UserDomainName & "\" & System.Environment.UserName
                 ACLAccessRule = New System.Security.AccessControl.FileSystemAccessRule(User, System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow)
 
-                OldACL = New System.Security.AccessControl.DirectorySecurity
-                OldACL.AddAccessRule(ACLAccessRule)
+                NewACL = New System.Security.AccessControl.DirectorySecurity
+                NewACL.AddAccessRule(ACLAccessRule)
 
                 DirInfo = New System.IO.DirectoryInfo(TempFolder)
                 ' Drops inherited rules so only the current user's full-control rule applies, and
                 ' it passes down to new files and subfolders.
-                OldACL.SetAccessRuleProtection(True, False)
-                DirInfo.SetAccessControl(OldACL)
+                NewACL.SetAccessRuleProtection(True, False)
+                DirInfo.SetAccessControl(NewACL)
             Catch ex As Exception
             End Try
         End If

@@ -19,13 +19,12 @@ Friend Module DropFile
     End Function
 
     Public Function DroppedFile(ByVal prmPath As String, Optional ByVal prmSuppressMsg As Boolean = False, Optional ByRef prmReturnMsg As String = "", Optional ByVal prmAssign As Boolean = False, Optional ByVal prmSecured As Boolean = False) As Boolean
-        Dim NewPath As String
-        Dim OldPath As String
+        Dim TempPath As String
         Dim retVal As Boolean = False
-        Dim DropFile As DropPDF
+        Dim objPDF As DropPDF
         Dim UsrWinID As String
         Dim FileName As String
-        Dim objFile As Submission
+        Dim objSubmit As Submission
 
         ' The extension is compared in lower case, so ".PDF" is accepted. These first checks show
         ' a message box even when prmSuppressMsg is True.
@@ -45,20 +44,20 @@ Friend Module DropFile
             FileName = Path.GetFileName(prmPath)
 
             'Get the path to the temp folder
-            OldPath = GetTempLocation() & FileName
+            TempPath = GetTempLocation() & FileName
 
             'Create a copy in the temp folder if it is different from what was dropped
-            If (File.Exists(prmPath)) And prmPath <> OldPath Then
+            If (File.Exists(prmPath)) And prmPath <> TempPath Then
                 ' Overwrite is allowed, so dropping a file with the same name again replaces the
                 ' earlier temp copy.
-                File.Copy(prmPath, OldPath, True)
+                File.Copy(prmPath, TempPath, True)
             End If
 
-            DropFile = New DropPDF(OldPath)
+            objPDF = New DropPDF(TempPath)
 
             ' Rejected only when the file has neither form fields nor text. With prmSuppressMsg
             ' set, the reason goes to prmReturnMsg instead of a message box.
-            If (Not DropFile.HasFormFields And Not DropFile.HasText) Then
+            If (Not objPDF.HasFormFields And Not objPDF.HasText) Then
                 If (Not prmSuppressMsg) Then
                     MessageBox.Show("The dropped file does not have text or form fields")
 
@@ -70,11 +69,11 @@ Friend Module DropFile
                 End If
             End If
 
-            objFile = New Submission
+            objSubmit = New Submission
 
-            retVal = objFile.DropFile(DropFile, OldPath, UsrWinID, prmSuppressMsg, prmAssign, prmReturnMsg, prmSecured)
+            retVal = objSubmit.DropFile(objPDF, TempPath, UsrWinID, prmSuppressMsg, prmAssign, prmReturnMsg, prmSecured)
 
-            objFile.Dispose()
+            objSubmit.Dispose()
 
             Return retVal
         End If

@@ -55,12 +55,12 @@ Module LockQ
     Public Sub ClearUserSigQLocks(ByVal prmUserID As String)
 
         ' Clean up any locks older than 1 day
-        Dim intFlagRedateThreshold As Integer = _
+        Dim intLockDateThreshold As Integer = _
             DateTimeFunctions.AsInteger(GetAS400DateModule.GetAS400Date, "yyyyMMdd")
 
         Using objCnn As New Connection.DataReader
             objCnn.Connect("Delete from GALIMG.IMGDBLCK WHERE USERID = ? and LOCKDATE < ?", _
-                           prmUserID, intFlagRedateThreshold.ToString)
+                           prmUserID, intLockDateThreshold.ToString)
         End Using
 
     End Sub
