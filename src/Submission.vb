@@ -33,7 +33,7 @@ Friend Class Submission
     ''' Dismiss 2" gives {"motion","dismiss"}. The result is empty when every word is dropped.
     ''' </summary>
     Private Function FilterOutWords(prmInput As String) As String()
-        Dim mpstrWordList As String = " a/an/and/as/at/but/by/filed/for/from/if/in/into/is/nor/of/off/on/once/onto/or/over/past/said/so/the/than/that/till/to/up/upon/with/when/yet"
+        Dim strWordList As String = " a/an/and/as/at/but/by/filed/for/from/if/in/into/is/nor/of/off/on/once/onto/or/over/past/said/so/the/than/that/till/to/up/upon/with/when/yet"
         Dim aryWordsToFilterOut() As String
         Dim i, n As Integer
         Dim strInput As String = prmInput
@@ -42,7 +42,7 @@ Friend Class Submission
         Dim aryParts() As String = strInput.Trim.ToLower.Split(" ")
         strInput = String.Empty
         If aryParts.Count > 0 Then
-            aryWordsToFilterOut = mpstrWordList.Split("/")
+            aryWordsToFilterOut = strWordList.Split("/")
             For i = 0 To aryParts.Count - 1
                 strInput = aryParts(i).Trim
                 If IsNumeric(strInput) Then
@@ -315,8 +315,8 @@ Friend Class Submission
             ' Collection is 1-based.
             For x As Integer = 1 To prmDocs.Count
                 efNewSubDocument = CType(prmDocs(x), EFileDocs)
-                Dim strData As String = IO.Path.GetFileName(efNewSubDocument.OrigLocation)
-                Dim strTempLoc As String = DropBoxSubs.GetTempLocation & strData
+                Dim strFileName As String = IO.Path.GetFileName(efNewSubDocument.OrigLocation)
+                Dim strTempLoc As String = DropBoxSubs.GetTempLocation & strFileName
                 lstDroppedFiles.Add(efNewSubDocument.OrigLocation)
                 If IO.File.Exists(efNewSubDocument.OrigLocation) Then
                     ' The PDF is read from a temp copy, and any file of the same name there is
@@ -440,8 +440,8 @@ Friend Class Submission
         Dim intLitNum As Short
         Dim strLitigant As String
         Dim objJIMSCase As JIMSCase
-        Dim efNewFiling As EFileDocs
-        Dim efNewSubFiling As EFile
+        Dim efNewSubDocument As EFileDocs
+        Dim efNewFiling As EFile
         Dim strAssignedJudge As String
         Dim blnGood As Boolean = False
 
@@ -493,8 +493,8 @@ Friend Class Submission
                     strAssignedJudge = GetJudge(intYear, strCaseType, intSeq, strLitType, intLitNum)
                 End If
 
-                efNewFiling = New EFileDocs
-                With efNewFiling
+                efNewSubDocument = New EFileDocs
+                With efNewSubDocument
                     ' DocPath is captured here because prmPDF is disposed before the submission is
                     ' created.
                     .OrigLocation = prmPDF.DocPath
@@ -506,8 +506,8 @@ Friend Class Submission
                     .FilingType = Me.FileCode
                 End With
 
-                efNewSubFiling = New EFile()
-                With efNewSubFiling
+                efNewFiling = New EFile()
+                With efNewFiling
                     .SubmissionType = EFile.SubmissionTypes.jmFiling
                     .FilingSourceID = GetFilingSource()
                     .UserID = prmUserID
@@ -517,11 +517,11 @@ Friend Class Submission
                     .SubmitCaseLitigantType = strLitType
                     .SubmitCaseLitigantSequence = intLitNum
                     .SubmitLitName = strLitigant
-                    .EFileDocs.Add(efNewFiling)
+                    .EFileDocs.Add(efNewSubDocument)
                 End With
                 ' The dropped file at prmPath is deleted only on success.
                 prmPDF.Dispose()
-                If efNewSubFiling.CreateSubmission(EFile.SubmissionTypes.jmFiling, "Drag drop filing", strAssignedJudge) Then
+                If efNewFiling.CreateSubmission(EFile.SubmissionTypes.jmFiling, "Drag drop filing", strAssignedJudge) Then
                     blnGood = True
                     If Not prmSuppressMessage Then
                         MessageBox.Show("The filing has been submitted to the Circuit Clerk", "Success", MessageBoxButtons.OK)
