@@ -270,7 +270,7 @@ Friend Class frmFormIDs
     Private Sub frmFormIDs_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ado = New Connection.DataReader
         ' The registry section is the form name without "frm". The default "0" opens the All view.
-        LastView = CShort(RegistryFunctions.GetSetting("Talrazo Associates, Ltd\PCJ Drop Box", Me.Name.Remove(0, 3), "LASTVIEW", "0"))
+        LastView = CShort(RegistryFunctions.GetSetting(DropBoxPath, Me.Name.Remove(0, 3), "LASTVIEW", "0"))
         SetViewMenus(LastView)
         ' The grid must be loaded before ShowHideCaseTypes, because it reads CASETYPE from the
         ' rows.
@@ -279,7 +279,7 @@ Friend Class frmFormIDs
     End Sub
 
     Private Sub frmFormIDs_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
-        RegistryFunctions.SaveSetting("Talrazo Associates, Ltd\PCJ Drop Box", Me.Name.Remove(0, 3), "LASTVIEW", LastView)
+        RegistryFunctions.SaveSetting(DropBoxPath, Me.Name.Remove(0, 3), "LASTVIEW", LastView)
     End Sub
 
     Private Sub frmFormIDs_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed

@@ -452,9 +452,9 @@ Friend Class frmSigQueue
     Private Sub frmSigQueue_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         tmr.Enabled = False
         If CheckRepository() = True Then
-            ' "DROP_BOX" is appended directly, so GetRepositoryPath must return a value ending in
+            ' DropBoxDir is appended directly, so GetRepositoryPath must return a value ending in
             ' a separator, as in "X:\Repo\" giving "X:\Repo\DROP_BOX".
-            RepositoryPath = GetRepositoryPath() & "DROP_BOX"
+            RepositoryPath = GetRepositoryPath() & DropBoxDir
             LoadGrid()
             tmr.Enabled = True
             ' Drag handlers are attached only when the repository is reachable; otherwise the grid
