@@ -11,12 +11,9 @@ Friend Class frmDocTabs
     Private UserID As String
 
     Public Function AddDoc(ByVal prmDocPath As String, ByVal prmDocName As String) As Boolean
-        Dim DocAdded As Boolean = False
-
         AddTab(prmDocPath, prmDocName)
-        DocAdded = True
 
-        Return DocAdded
+        Return True
     End Function
 
     Private Sub AddTab(ByVal DocPath As String, ByVal DocName As String)
